@@ -1,0 +1,34 @@
+Imports ZaltaVo.UtilWeb
+Imports System.Web.UI
+Imports ZaltaVo.UtilConstants
+
+Partial Public Class LoginTasks
+    Inherits System.Web.UI.Page
+    Private aUser As User
+    Private aMgr As UserMgr
+    Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        Dim aUserRole As String
+        Try
+            If WEB_SESSION Then
+                aUser = Session("User")
+                If aUser Is Nothing Then
+                    Response.Redirect("Out.aspx", False)
+                    Exit Sub
+                End If
+            End If
+            aMgr = New UserMgr
+            aMgr.SetLastLogin(aUser)
+            Session("User") = aUser
+            aUserRole = aUser.UserRole
+            If aUserRole = "Normal" Then
+                Response.Redirect("FMSendSMS.aspx", False)
+            Else
+                Response.Redirect("MainFrame.aspx", False)
+            End If
+
+        Catch ex As Exception
+            ShowEx(Status, ex)
+        End Try
+    End Sub
+
+End Class
