@@ -106,12 +106,11 @@ Public Module UtilElleVia
         Else
             aPath = System.Web.HttpContext.Current.Request.PhysicalApplicationPath
         End If
-        ' Drops the trailing separator and then cuts at the last backslash. For example,
+        ' Drops the trailing separator and then the last folder. For example,
         ' "C:\FF\web\" becomes "C:\FF\web" and then "C:\FF\". The base path must end with a
-        ' separator and contain another backslash. An empty path, or one with no other
-        ' backslash, gives Left a negative length, and Left throws.
+        ' separator.
         aPath = Left(aPath, aPath.Length - 1)
-        aPath = Left(aPath, aPath.LastIndexOf("\")) & "\"
+        aPath = System.IO.Path.GetDirectoryName(aPath) & System.IO.Path.DirectorySeparatorChar
         Return aPath
     End Function
 
