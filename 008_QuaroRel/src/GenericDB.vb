@@ -15,7 +15,7 @@ Public Class GenericDB
     Public Sub SetConnStr(ByVal inConnectionStr As String, ByVal inProvider As String)
         aConnStr = inConnectionStr
         aDBProvider = inProvider
-        aDBProviderFactory = DbProviderFactories.GetFactory(inProvider)
+        aDBProviderFactory = If(inProvider = "System.Data.OleDb", JetOleDb.OleDbFactory.Instance, DbProviderFactories.GetFactory(inProvider))
     End Sub
 
     Public ReadOnly Property isConnSet As Boolean
