@@ -1,0 +1,252 @@
+' Stand-in for the fax engine DataTech.FaxManNet.FaxMan: a plain device that keeps its queue and
+' log as one XML file per fax in <application folder>/faxman/faxes (the folder beside core/ and
+' web/), so that the service and the web site see the same faxes. Each QueryLog first does the
+' device's work: a TIFF put into Server.ReceivePath becomes a received fax, and every queued fax
+' that is due goes out on a line that may send.
+Imports System.IO
+Imports System.Text.RegularExpressions
+Imports System.Threading
+Imports System.Xml.Serialization
+
+Namespace DataTech.FaxManNet
+
+    ''' <summary>The receive settings of the engine, as the process running it sets them.</summary>
+    Public Class Server
+        Public Property AutoReceive As Boolean
+        Public Property ReceivePath As String = ""
+        Public Property ReceiveID As String = ""
+    End Class
+
+    Public Class FaxMan
+        Private Const LineSpeed As Integer = 14400
+        Private Shared ReadOnly aGate As New Object
+        Private Shared ReadOnly aSerializer As New XmlSerializer(GetType(Fax))
+        Friend ReadOnly Folder As String
+        Private ReadOnly aFaxFolder As String
+        Private aShutdown As Boolean
+        Private aHandlers As FaxEventHandler
+        Private aWatch As Timer
+        Private aSeen As Date
+
+        Public ReadOnly Property Server As New Server
+
+        Public Event ModemDetectCompleted(ByVal sender As Object)
+
+        ''' <summary>Raised for every fax whose state changed, found by looking at the folder each second.</summary>
+        Public Custom Event FaxStatus As FaxEventHandler
+            AddHandler(ByVal value As FaxEventHandler)
+                aHandlers = CType([Delegate].Combine(aHandlers, value), FaxEventHandler)
+                If aWatch Is Nothing Then
+                    aSeen = Now
+                    aWatch = New Timer(AddressOf Watch, Nothing, 1000, 1000)
+                End If
+            End AddHandler
+            RemoveHandler(ByVal value As FaxEventHandler)
+                aHandlers = CType([Delegate].Remove(aHandlers, value), FaxEventHandler)
+            End RemoveHandler
+            RaiseEvent(ByVal sender As Object, ByVal args As FaxEventArgs)
+                If aHandlers IsNot Nothing Then aHandlers.Invoke(sender, args)
+            End RaiseEvent
+        End Event
+
+        Public Sub New()
+            Folder = Path.Combine(Path.GetDirectoryName(AppDomain.CurrentDomain.BaseDirectory.TrimEnd(Path.DirectorySeparatorChar)), "faxman")
+            aFaxFolder = Path.Combine(Folder, "faxes")
+            Directory.CreateDirectory(aFaxFolder)
+        End Sub
+
+        ''' <summary>The device's lines as last stored.</summary>
+        Public ReadOnly Property Modems As Modems
+            Get
+                Return New Modems(Me)
+            End Get
+        End Property
+
+        ''' <summary>Queues a fax, its files taken in as one TIFF, and returns its id.</summary>
+        Public Function SendFax(ByVal inFax As Fax) As Integer
+            SyncLock aGate
+                Using aLock As FileStream = Locked()
+                    inFax.FaxId = NextId(aLock)
+                    inFax.Log = FaxLog.Queued
+                    inFax.FaxStatus = FaxManNet.FaxStatus.FS_WSEND
+                    If inFax.SendDateTime = Date.MinValue Then inFax.SendDateTime = Now
+                    Dim aImage As String = Path.Combine(aFaxFolder, inFax.FaxId & ".tif")
+                    Try
+                        For Each aFile As String In inFax.FaxFiles
+                            TiffPages.Import(aFile, aImage)
+                        Next
+                        inFax.TotalPages = TiffPages.Count(aImage)
+                        inFax.Files = aImage
+                    Catch ex As Exception
+                        inFax.Files = ""
+                    End Try
+                    SaveFax(inFax)
+                End Using
+            End SyncLock
+            Return inFax.FaxId
+        End Function
+
+        ''' <summary>The faxes whose Log is one of the values in a filter such as "Log=4 OR Log=8".</summary>
+        Public Function QueryLog(ByVal inFilter As String) As Log
+            Process()
+            Dim aLogs As New List(Of Integer)
+            For Each aMatch As Match In Regex.Matches(inFilter, "Log\s*=\s*(\d+)", RegexOptions.IgnoreCase)
+                aLogs.Add(CInt(aMatch.Groups(1).Value))
+            Next
+            Dim aResult As New Log
+            For Each aFax As Fax In LoadFaxes()
+                If aLogs.Count = 0 OrElse aLogs.Contains(aFax.Log) Then aResult.Add(aFax)
+            Next
+            Return aResult
+        End Function
+
+        ''' <summary>Removes a fax, queued or logged, with its image.</summary>
+        Public Sub DeleteFax(ByVal inFaxId As Integer)
+            SyncLock aGate
+                Using aLock As FileStream = Locked()
+                    Dim aEntry As String = Path.Combine(aFaxFolder, inFaxId & ".xml")
+                    Dim aFax As Fax = LoadFax(aEntry)
+                    If aFax IsNot Nothing AndAlso aFax.Files <> "" Then File.Delete(aFax.Files)
+                    File.Delete(aEntry)
+                End Using
+            End SyncLock
+        End Sub
+
+        ''' <summary>Turns a document (TIFF, image or PDF) into fax pages, appended when the destination exists.</summary>
+        Public Sub ImportFiles(ByVal inSrcFile As String, ByVal inDestFile As String, ByVal inOption As Integer)
+            TiffPages.Import(inSrcFile, inDestFile)
+        End Sub
+
+        Public Sub ShutdownServer()
+            aShutdown = True
+            If aWatch IsNot Nothing Then aWatch.Dispose()
+        End Sub
+
+        Friend Sub OnModemDetectCompleted()
+            RaiseEvent ModemDetectCompleted(Me)
+        End Sub
+
+        Private Sub Process()
+            If aShutdown Then Exit Sub
+            SyncLock aGate
+                Using aLock As FileStream = Locked()
+                    Dim aModems As List(Of Modem) = Modems.ToList()
+                    If Server.AutoReceive AndAlso Directory.Exists(Server.ReceivePath) Then Receive(aLock, aModems.Find(Function(m) m.Receive))
+                    For Each aFax As Fax In LoadFaxes()
+                        If aFax.Log = FaxLog.Queued AndAlso aFax.SendDateTime <= Now Then Dial(aFax, aModems)
+                    Next
+                End Using
+            End SyncLock
+        End Sub
+
+        Private Sub Receive(ByVal inLock As FileStream, ByVal inModem As Modem)
+            If inModem Is Nothing Then Exit Sub
+            For Each aFile As String In Directory.GetFiles(Server.ReceivePath)
+                If Path.GetFileName(aFile).StartsWith("fm", StringComparison.OrdinalIgnoreCase) OrElse Not Regex.IsMatch(aFile, "\.tiff?$", RegexOptions.IgnoreCase) Then Continue For
+                Dim aPages As Integer
+                Try
+                    aPages = TiffPages.Count(aFile)
+                Catch ex As Exception
+                    Continue For
+                End Try
+                Dim aFax As New Fax With {.FaxId = NextId(inLock), .RemoteID = Path.GetFileNameWithoutExtension(aFile), .SentPort = inModem.Port,
+                    .TotalPages = aPages, .PagesSent = aPages, .PercentageComplete = 100, .Speed = LineSpeed, .SentDateTime = Now, .SendDateTime = Now}
+                aFax.Files = Path.Combine(Server.ReceivePath, "fm-" & aFax.FaxId & ".tif")
+                File.Move(aFile, aFax.Files)
+                Finish(aFax, FaxLog.Received, FaxError.FE_OK)
+            Next
+        End Sub
+
+        ' A fax goes out on its own port when that line may send, else on the first line that may.
+        Private Sub Dial(ByVal inFax As Fax, ByVal inModems As List(Of Modem))
+            Dim aModem As Modem = inModems.Where(Function(m) m.Send).OrderBy(Function(m) m.Port <> inFax.Port).FirstOrDefault()
+            If aModem Is Nothing Then Exit Sub
+            inFax.SentPort = aModem.Port
+            inFax.SentDateTime = Now
+            If inFax.Files = "" Then
+                Finish(inFax, FaxLog.Failed, FaxError.FE_INVALID_FAXFILE)
+            ElseIf inFax.FaxNumber.Trim = "" Then
+                Finish(inFax, FaxLog.Failed, FaxError.FE_BAD_DIAL)
+            Else
+                inFax.RemoteID = inFax.FaxNumber
+                inFax.PagesSent = inFax.TotalPages
+                inFax.PercentageComplete = 100
+                inFax.Speed = LineSpeed
+                Finish(inFax, FaxLog.Sent, FaxError.FE_OK)
+            End If
+        End Sub
+
+        Private Sub Finish(ByVal inFax As Fax, ByVal inLog As FaxLog, ByVal inError As FaxError)
+            inFax.Log = inLog
+            inFax.FaxError = inError
+            inFax.FaxStatus = If(inError = FaxError.FE_OK, FaxManNet.FaxStatus.FS_COMPLETE, FaxManNet.FaxStatus.FS_ERROR)
+            SaveFax(inFax)
+        End Sub
+
+        Private Sub Watch(ByVal inState As Object)
+            Dim aNow As Date = Now
+            Try
+                For Each aFile As String In Directory.GetFiles(aFaxFolder, "*.xml")
+                    Dim aFax As Fax = If(File.GetLastWriteTime(aFile) >= aSeen, LoadFax(aFile), Nothing)
+                    If aFax IsNot Nothing Then RaiseEvent FaxStatus(Me, New FaxEventArgs With {.Fax = aFax})
+                Next
+            Catch ex As Exception
+            End Try
+            aSeen = aNow
+        End Sub
+
+        ' The file "lastid" is both the lock between processes and the last fax id given out.
+        Private Function Locked() As FileStream
+            Dim aStream As New FileStream(Path.Combine(Folder, "lastid"), FileMode.OpenOrCreate, FileAccess.ReadWrite, FileShare.ReadWrite)
+            For i As Integer = 1 To 100
+                Try
+                    aStream.Lock(0, 1)
+                    Return aStream
+                Catch ex As IOException
+                    Thread.Sleep(100)
+                End Try
+            Next
+            aStream.Dispose()
+            Throw New IOException("The fax engine is busy.")
+        End Function
+
+        Private Function NextId(ByVal inLock As FileStream) As Integer
+            inLock.Position = 0
+            Dim aId As Integer = CInt(Val(New StreamReader(inLock).ReadToEnd())) + 1
+            Dim aBytes As Byte() = Text.Encoding.ASCII.GetBytes(aId.ToString())
+            inLock.SetLength(0)
+            inLock.Position = 0
+            inLock.Write(aBytes, 0, aBytes.Length)
+            inLock.Flush()
+            Return aId
+        End Function
+
+        Private Sub SaveFax(ByVal inFax As Fax)
+            Dim aEntry As String = Path.Combine(aFaxFolder, inFax.FaxId & ".xml")
+            Using aStream As FileStream = File.Create(aEntry & ".tmp")
+                aSerializer.Serialize(aStream, inFax)
+            End Using
+            ReplaceFile(aEntry & ".tmp", aEntry)
+        End Sub
+
+        Private Function LoadFax(ByVal inEntry As String) As Fax
+            Try
+                Using aStream As FileStream = File.OpenRead(inEntry)
+                    Return CType(aSerializer.Deserialize(aStream), Fax)
+                End Using
+            Catch ex As Exception
+                Return Nothing
+            End Try
+        End Function
+
+        Private Function LoadFaxes() As List(Of Fax)
+            Return Directory.GetFiles(aFaxFolder, "*.xml").Select(AddressOf LoadFax).Where(Function(f) f IsNot Nothing).OrderBy(Function(f) f.FaxId).ToList()
+        End Function
+
+        Friend Shared Sub ReplaceFile(ByVal inTemp As String, ByVal inFile As String)
+            If File.Exists(inFile) Then File.Replace(inTemp, inFile, Nothing) Else File.Move(inTemp, inFile)
+        End Sub
+
+    End Class
+
+End Namespace
