@@ -1,0 +1,2 @@
+-- Schema of db/scanfolderlog.mdb (SQLite, read through stubs/JetOleDb); scripts/create-data.sh makes the file from it.
+CREATE TABLE fl_scanfolderlog (oid INTEGER PRIMARY KEY AUTOINCREMENT, logdate DATETIME, senderemail TEXT COLLATE NOCASE, recipientemail TEXT COLLATE NOCASE, subject TEXT COLLATE NOCASE, content TEXT, attname TEXT COLLATE NOCASE, srcfilename TEXT COLLATE NOCASE, destserver TEXT COLLATE NOCASE, destport INTEGER, status TEXT COLLATE NOCASE, statusmessage TEXT COLLATE NOCASE);

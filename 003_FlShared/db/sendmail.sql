@@ -1,0 +1,4 @@
+-- Schema of db/sendmail.mdb and db/queue.mdb (SQLite, read through stubs/JetOleDb); scripts/create-data.sh makes the file from it.
+CREATE TABLE fl_sendmail (oid INTEGER PRIMARY KEY AUTOINCREMENT, faxid TEXT COLLATE NOCASE, dir TEXT COLLATE NOCASE, logdate DATETIME, senderemail TEXT COLLATE NOCASE, sendername TEXT COLLATE NOCASE, recipients TEXT COLLATE NOCASE, subject TEXT COLLATE NOCASE, body TEXT,
+  attpath TEXT, attname TEXT COLLATE NOCASE, srcfilepath TEXT, srcfilename TEXT COLLATE NOCASE, server TEXT COLLATE NOCASE, port INTEGER, userid TEXT COLLATE NOCASE, pwd TEXT, enable_ssl BIT NOT NULL DEFAULT 0,
+  active BIT NOT NULL DEFAULT 0, totaltries INTEGER, retryinterval INTEGER, currenttry INTEGER DEFAULT 0, nexttrydate DATETIME, trydate DATETIME, trystatus TEXT COLLATE NOCASE, success BIT NOT NULL DEFAULT 0, completed BIT NOT NULL DEFAULT 0);

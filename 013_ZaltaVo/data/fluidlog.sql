@@ -1,0 +1,5 @@
+-- Schema of data/fluidlog.mdb and its empty template data/fluidlogempty.mdb (SQLite, read through stubs/JetOleDb); scripts/create-data.sh makes the file from it.
+CREATE TABLE fl_smsout (oid INTEGER PRIMARY KEY AUTOINCREMENT, LogDate DATETIME, Recipient TEXT COLLATE NOCASE, EmailTo TEXT COLLATE NOCASE, EmailCc TEXT COLLATE NOCASE, EmailBcc TEXT COLLATE NOCASE, Message TEXT, Status TEXT COLLATE NOCASE, Sender TEXT COLLATE NOCASE, Charset TEXT COLLATE NOCASE,
+  Remark TEXT COLLATE NOCASE, Subject TEXT COLLATE NOCASE, Retries INTEGER DEFAULT 0, MimeMessage TEXT, TransMode TEXT COLLATE NOCASE, UpdateDate DATETIME, ProcessedRecipient TEXT COLLATE NOCASE, ProcessedSubject TEXT COLLATE NOCASE, ProcessedMessage TEXT, TransmissionOid INTEGER DEFAULT 0);
+CREATE TABLE fl_smsin (oid INTEGER PRIMARY KEY AUTOINCREMENT, MessageDate DATETIME, IncomingNumber TEXT COLLATE NOCASE, Message TEXT, ModemLine TEXT COLLATE NOCASE, Status TEXT COLLATE NOCASE, FilterExpression TEXT, RoutedAction TEXT COLLATE NOCASE);
+CREATE TABLE fl_pop_msg (oid INTEGER PRIMARY KEY AUTOINCREMENT, userid TEXT COLLATE NOCASE, mimemessage TEXT, mimesize INTEGER);
