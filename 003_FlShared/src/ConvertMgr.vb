@@ -53,6 +53,7 @@ Public Class ConvertMgr
                         Dim ms As New IO.MemoryStream
                         sourceImage.Save(ms, ImageFormat.Png)
                         Dim resTiffImage As iTextSharp.text.Image = iTextSharp.text.Image.GetInstance(ms.ToArray)
+                        resTiffImage.SetDpi(CInt(sourceImage.HorizontalResolution), CInt(sourceImage.VerticalResolution)) ' Mono's PNG encoder drops the resolution
                         ms.Close()
                         ms.Dispose()
 

@@ -1,6 +1,6 @@
 ' Part of the fax engine stand-in (DataTech.FaxManNet): reads a document's pages (TIFF and other
-' images through System.Drawing, PDF through Docnet/pdfium at 200 dpi) and writes them as a
-' black-and-white multi-page fax TIFF (CCITT G4) through LibTiff.NET.
+' images through System.Drawing, PDF through Docnet/pdfium; 200 dpi where a source gives none) and
+' writes them as a black-and-white multi-page fax TIFF (CCITT G4) through LibTiff.NET.
 Imports System.Drawing
 Imports System.Drawing.Imaging
 Imports System.IO
@@ -43,7 +43,7 @@ Namespace DataTech.FaxManNet
                         aImage.SelectActiveFrame(FrameDimension.Page, i)
                         Using aFrame As New Bitmap(aImage)
                             Dim aData As BitmapData = aFrame.LockBits(New Rectangle(0, 0, aFrame.Width, aFrame.Height), ImageLockMode.ReadOnly, PixelFormat.Format32bppArgb)
-                            Dim aPage As New Page With {.Width = aFrame.Width, .Height = aFrame.Height, .Dpi = aImage.HorizontalResolution}
+                            Dim aPage As New Page With {.Width = aFrame.Width, .Height = aFrame.Height, .Dpi = If(aImage.HorizontalResolution > 1, aImage.HorizontalResolution, PdfDpi)}
                             ReDim aPage.Bgra(aPage.Width * aPage.Height * 4 - 1)
                             Marshal.Copy(aData.Scan0, aPage.Bgra, 0, aPage.Bgra.Length)
                             aFrame.UnlockBits(aData)
