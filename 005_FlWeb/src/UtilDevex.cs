@@ -20,12 +20,12 @@ namespace FlWeb
             inGrid.SettingsText.EmptyDataRow = aMsg;
         }
 
-        public static void ShowEx(ref ASPxGridView inGrid, Exception ex)
+        public static void ShowEx(this ASPxGridView inGrid, Exception ex)
         {
             ShowEx(ref inGrid, UtilCommon.GetExMessage(ex));
         }
 
-        public static void ShowEx(ref Label inLabel, Exception ex, string inPrefix)
+        public static void ShowEx(this Label inLabel, Exception ex, string inPrefix)
         {
             inLabel.Text = inPrefix + UtilCommon.GetExMessage(ex);
         }
@@ -77,7 +77,7 @@ namespace FlWeb
         /// <summary>
         /// date - at 00:00:00
         /// </summary>
-        public static DateTime GetDate(DevExpress.Web.ASPxEditors.ASPxDateEdit inDateEdit)
+        public static DateTime GetDate(this DevExpress.Web.ASPxEditors.ASPxDateEdit inDateEdit)
         {
             DateTime lTime;
 
@@ -89,7 +89,7 @@ namespace FlWeb
             return lTime;
         }
 
-        public static DateTime GetDateDayEnd(DevExpress.Web.ASPxEditors.ASPxDateEdit inDateEdit)
+        public static DateTime GetDateDayEnd(this DevExpress.Web.ASPxEditors.ASPxDateEdit inDateEdit)
         {
             DateTime lTime;
 
@@ -158,7 +158,7 @@ namespace FlWeb
             inCombobox.DataBind();
         }
 
-        public static void PopulateGridView(ASPxGridView inGridView, DataTable inDT, string inKey)
+        public static void PopulateGridView(this ASPxGridView inGridView, DataTable inDT, string inKey)
         {
             inGridView.DataSource = inDT;
             inGridView.KeyFieldName = inKey;
@@ -168,13 +168,13 @@ namespace FlWeb
         /// <summary>
         /// Selected Keys from grid - oid
         /// </summary>
-        public static string GetGridSelectedKeyStr(ASPxGridView inGridView)
+        public static string GetGridSelectedKeyStr(this ASPxGridView inGridView)
         {
             // Defaults to the oid column, unquoted.
             return GetGridSelectedKeyStr(inGridView, "oid", false);
         }
 
-        public static string GetGridSelectedKeyStr(ASPxGridView inGridView, string inKey, bool inQuoted = false)
+        public static string GetGridSelectedKeyStr(this ASPxGridView inGridView, string inKey, bool inQuoted = false)
         {
             List<object> data = inGridView.GetSelectedFieldValues(new string[] { inKey });
             List<string> l = new List<string>();
