@@ -259,7 +259,7 @@ Public Class FaxMgr
                             ByVal inEmailList As Hashtable) As Hashtable
         ' Only the emptiness test uses the trimmed text. Key and value are the column value as
         ' stored, so entries that differ only by spaces stay separate.
-        Dim email As String = Trim(UtilCommon.FixNull(inRow.Item("email")))
+        Dim email As String = Strings.Trim(UtilCommon.FixNull(inRow.Item("email")))
         If email <> "" Then
             If Not inEmailList.Contains(inRow.Item("email")) Then
                 inEmailList.Add(inRow.Item("email"), inRow.Item("email"))
@@ -443,7 +443,7 @@ Public Class FaxMgr
 
         Dim emailList As New List(Of String)
         For Each aRow In sendLineDT.Rows
-            Dim email As String = Trim(UtilCommon.FixNull(aRow.Item("email")))
+            Dim email As String = Strings.Trim(UtilCommon.FixNull(aRow.Item("email")))
             ' Blank emails are skipped, and each address is listed once even when it is assigned
             ' to several lines.
             If email.Length > 0 Then
