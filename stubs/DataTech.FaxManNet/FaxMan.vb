@@ -21,6 +21,7 @@ Namespace DataTech.FaxManNet
         Private Const LineSpeed As Integer = 14400
         Private Shared ReadOnly aGate As New Object
         Private Shared ReadOnly aSerializer As New XmlSerializer(GetType(Fax))
+        Private Shared ReadOnly aWatched As New List(Of FaxMan) ' an engine with listeners reports for the life of the process
         Friend ReadOnly Folder As String
         Private ReadOnly aFaxFolder As String
         Private aShutdown As Boolean
@@ -38,6 +39,9 @@ Namespace DataTech.FaxManNet
                 aHandlers = CType([Delegate].Combine(aHandlers, value), FaxEventHandler)
                 If aWatch Is Nothing Then
                     aSeen = Now
+                    SyncLock aWatched
+                        aWatched.Add(Me)
+                    End SyncLock
                     aWatch = New Timer(AddressOf Watch, Nothing, 1000, 1000)
                 End If
             End AddHandler
