@@ -1,5 +1,5 @@
 Imports System.Data
-Imports System.Data.OleDb
+Imports JetOleDb
 Imports System.Data.SqlClient
 Imports System.IO
 
@@ -9,7 +9,7 @@ Public Class AccessDB
 
     Private aConn As OleDbConnection
     Private aSQL As String
-    Private aAdapter As OleDb.OleDbDataAdapter
+    Private aAdapter As OleDbDataAdapter
     Private aBuilder As OleDbCommandBuilder
     Private aCommand As OleDbCommand
     Private aDS As DataSet

@@ -10,7 +10,7 @@ Imports System.Web.UI.WebControls
 Public Class ContactGroupDetail
     Inherits System.Web.UI.Page
 
-    Private aConfigDB As New ConfigDB
+    Private aConfigDB As New FlShared.ConfigDB
     Private aDT As DataTable, aRow As DataRow, aTable As String = "fl_contact"
     Private aUserRow As DataRow
 
@@ -203,7 +203,7 @@ Public Class ContactGroupDetail
     Private Sub DataGridView_CustomCallback(ByVal sender As Object, ByVal e As DevExpress.Web.ASPxGridView.ASPxGridViewCustomCallbackEventArgs) Handles DataGridView.CustomCallback
         Select Case (CType(e.Parameters, String))
             Case "del"
-                Dim aList As List(Of String) = UtilCommon.ConvStrToList(CType(Session("GlobalFaxContacts"), String), False)
+                Dim aList As List(Of String) = QuaroRel.UtilCommon.ConvStrToList(CType(Session("GlobalFaxContacts"), String), False)
                 Dim aItem As String
 
                 For Each aItem In DataGridView.GetSelectedFieldValues("oid")
@@ -212,13 +212,13 @@ Public Class ContactGroupDetail
                     End If
                 Next
 
-                Session("GlobalFaxContacts") = UtilCommon.ConvListToStr(aList)
+                Session("GlobalFaxContacts") = QuaroRel.UtilCommon.ConvListToStr(aList)
 
                 DataGridView.Selection.UnselectAll()
 
             Case "sel"
 
-                Dim aList As List(Of String) = UtilCommon.ConvStrToList(CType(Session("GlobalFaxContacts"), String), False)
+                Dim aList As List(Of String) = QuaroRel.UtilCommon.ConvStrToList(CType(Session("GlobalFaxContacts"), String), False)
                 Dim aItem As String
 
                 For Each aItem In SelectGridView.GetSelectedFieldValues("oid")
@@ -227,7 +227,7 @@ Public Class ContactGroupDetail
                     End If
                 Next
 
-                Session("GlobalFaxContacts") = UtilCommon.ConvListToStr(aList)
+                Session("GlobalFaxContacts") = QuaroRel.UtilCommon.ConvListToStr(aList)
         End Select
     End Sub
 

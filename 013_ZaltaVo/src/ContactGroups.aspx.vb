@@ -58,7 +58,7 @@ Public Class ContactGroups
                 SaveButton.Visible = False
             End If
         Catch ex As Exception
-            ShowEx(EditStatus, ex, Resources.MainResource.ErrorColon)
+            FlWeb.UtilDevex.ShowEx(EditStatus, ex, Resources.MainResource.ErrorColon)
             SaveButton.Visible = False
         End Try
     End Sub
@@ -90,7 +90,7 @@ Public Class ContactGroups
             End If
 
         Catch ex As Exception
-            ShowEx(EditStatus, ex, Resources.MainResource.ErrorColon)
+            FlWeb.UtilDevex.ShowEx(EditStatus, ex, Resources.MainResource.ErrorColon)
 
         End Try
     End Sub

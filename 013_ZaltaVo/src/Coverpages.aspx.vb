@@ -16,7 +16,7 @@ Imports System.Data
 Public Class Coverpages
     Inherits System.Web.UI.Page
 
-    Private aConfigDB As New ConfigDB
+    Private aConfigDB As New FlShared.ConfigDB
     Private aDT As DataTable
     Private aRow As DataRow
     Private aTable As String = "fl_coverpage"

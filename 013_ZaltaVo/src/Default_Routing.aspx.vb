@@ -11,7 +11,7 @@ Partial Class DefaultRouting
     ''' A new page instance is built for each request, so these fields never carry values from one
     ''' callback to the next.
     ''' </summary>
-    Dim aConfigDB As New ConfigDB
+    Dim aConfigDB As New FlShared.ConfigDB
     Dim aDT As DataTable
     Dim aRow As DataRow
 	Dim aTable As String
@@ -46,7 +46,7 @@ Partial Class DefaultRouting
 
     Sub DisplayRecord(ByVal inPos As Long)
         Try
-            Dim WConfig As ConfigDB
+            Dim WConfig As FlShared.ConfigDB
             WConfig = aConfigDB
             Dim aUserDT As DataTable = WConfig.GetDTSort("fl_user", "username")
             UtilDevex.PopulateGridView(SelectGridView, aUserDT, "oid")

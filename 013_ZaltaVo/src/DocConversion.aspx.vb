@@ -9,11 +9,12 @@ Imports DevExpress.Web.Data
 Public Class DocConversion
     Inherits System.Web.UI.Page
 
-    Dim aConfigDB As New ConfigDB
+    Dim aConfigDB As New FlShared.ConfigDB
     Dim aDT As DataTable
     Dim aRow As DataRow
 
     Dim aTable As String = "fl_conversion"
+    Const COL_OID As String = "oid", COL_FILEEXT As String = "fileext", DEFAULT_DOC_OID As Long = 1
     Dim aHTMLConvertTable As String = "fl_htmlconvert"
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
@@ -70,7 +71,7 @@ Public Class DocConversion
                 If inOID = DEFAULT_DOC_OID Then
                     ActionList.SelectedIndex = 0
                 Else
-                    Dim aItems As ListEditItem
+                    Dim aItems As DevExpress.Web.ASPxEditors.ListEditItem
                     ' If no item matches the stored fileaction, the previous selection is left as
                     ' it was.
                     For Each aItems In ActionList.Items

@@ -8,7 +8,7 @@ Imports Modem = DataTech.FaxManNet.Modem
 
 Public Class FMMonitor
     Inherits System.Web.UI.Page
-    Private aConfigDB As New ConfigDB
+    Private aConfigDB As New FlShared.ConfigDB
     Private aDT As DataTable    'DataTable for FM monitor
     Private aRow As DataRow
     Private aTable As String = "fl_modem"
@@ -34,7 +34,7 @@ Public Class FMMonitor
                     aConfigDB.UpdateFaxStatusHander(True)
                 End If
                 ' A new two-hour window starts only when the stored one has run out.
-                If UtilCommon.TimeExceeded(Session(CurVar), TimeLimit) Then Session(CurVar) = Now
+                If QuaroRel.UtilCommon.TimeExceeded(Session(CurVar), TimeLimit) Then Session(CurVar) = Now
                 Display()
             End If
         Catch ex As Exception
@@ -70,7 +70,7 @@ Public Class FMMonitor
     Private Sub DataGridView_AfterPerformCallback(ByVal sender As Object, ByVal e As DevExpress.Web.ASPxGridView.ASPxGridViewAfterPerformCallbackEventArgs) Handles DataGridView.AfterPerformCallback
         Display()
         ' Sets cpClose to "1" once 120 minutes have passed, so the client closes the page.
-        If UtilCommon.TimeExceeded(Session(CurVar), TimeLimit) Then
+        If QuaroRel.UtilCommon.TimeExceeded(Session(CurVar), TimeLimit) Then
             DataGridView.JSProperties("cpClose") = "1"
         End If
     End Sub

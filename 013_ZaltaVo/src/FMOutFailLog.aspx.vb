@@ -11,7 +11,7 @@ Partial Public Class FMOutFailLog
 
     Dim aUserRow As DataRow
     Dim aLogDB As FaxLogDB = New FaxLogDB
-    Dim aConfigDB As ConfigDB = New ConfigDB
+    Dim aConfigDB As FlShared.ConfigDB = New FlShared.ConfigDB
     Dim aDT As DataTable
     Dim aRow As DataRow
     Dim aTable As String = "fl_outfax"

@@ -16,7 +16,7 @@ Partial Public Class FMOutOkLog
 
     Dim aUserRow As DataRow
     Dim aLogDB As New FaxLogDB
-    Dim aConfigDB As New ConfigDB
+    Dim aConfigDB As New FlShared.ConfigDB
     Dim aDT As DataTable
     Dim aRow As DataRow
     Dim aTable As String = "fl_outfax"

@@ -55,7 +55,7 @@ Partial Public Class FMPendingLog
 
         ' Once 120 minutes have passed since the recorded start, cpClose is sent to the client so
         ' live refreshing stops.
-        If UtilCommon.TimeExceeded(CDate(Session(CurVar)), TimeLimit) Then
+        If QuaroRel.UtilCommon.TimeExceeded(CDate(Session(CurVar)), TimeLimit) Then
             DataGridView.JSProperties("cpClose") = "1"
         End If
 

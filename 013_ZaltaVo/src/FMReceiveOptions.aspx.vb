@@ -12,7 +12,7 @@ Imports FlWeb
 Partial Public Class FMReceiveOptions
     Inherits System.Web.UI.Page
 
-    Private aConfigDB As New ConfigDB()
+    Private aConfigDB As New FlShared.ConfigDB()
     Private aDT As DataTable
     Private aRow As DataRow
     Private aTable As String = "fl_fmserver"

@@ -10,7 +10,7 @@ Partial Public Class FMSendFax
     Inherits System.Web.UI.Page
     Private aUserRow As DataRow
     Private aEmail As String = ""
-    Private aConfigDB As New ConfigDB
+    Private aConfigDB As New FlShared.ConfigDB
     Private aTable As String = "fl_contact"
     Private aRow As DataRow
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
@@ -227,24 +227,24 @@ Partial Public Class FMSendFax
     Private Sub DataGridView_CustomCallback(ByVal sender As Object, ByVal e As DevExpress.Web.ASPxGridView.ASPxGridViewCustomCallbackEventArgs) Handles DataGridView.CustomCallback
         Select Case e.Parameters
             Case "del"
-                Dim lList As List(Of String) = UtilCommon.ConvStrToList(CStr(Session.Item("GlobalFaxContacts")), False)
+                Dim lList As List(Of String) = QuaroRel.UtilCommon.ConvStrToList(CStr(Session.Item("GlobalFaxContacts")), False)
                 Dim lOid As String
                 For Each lOid In Me.DataGridView.GetSelectedFieldValues(New String() {"oid"})
                     If lList.Contains(lOid) Then
                         lList(lList.IndexOf(lOid)) = ""
                     End If
                 Next
-                Session.Item("GlobalFaxContacts") = UtilCommon.ConvListToStr(lList)
+                Session.Item("GlobalFaxContacts") = QuaroRel.UtilCommon.ConvListToStr(lList)
                 DataGridView.Selection.UnselectAll()
             Case "sel"
-                Dim lList As List(Of String) = UtilCommon.ConvStrToList(CStr(Session.Item("GlobalFaxContacts")), False)
+                Dim lList As List(Of String) = QuaroRel.UtilCommon.ConvStrToList(CStr(Session.Item("GlobalFaxContacts")), False)
                 Dim lOid As String
                 For Each lOid In Me.SelectGridView.GetSelectedFieldValues(New String() {"oid"})
                     If Not lList.Contains(lOid) Then
                         lList.Add(lOid)
                     End If
                 Next
-                Session.Item("GlobalFaxContacts") = UtilCommon.ConvListToStr(lList)
+                Session.Item("GlobalFaxContacts") = QuaroRel.UtilCommon.ConvListToStr(lList)
         End Select
 
     End Sub

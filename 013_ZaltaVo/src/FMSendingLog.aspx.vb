@@ -68,7 +68,7 @@ Public Class FMSendingLog
         ' The start time is set only on first display and by "reloop", so grid refreshes alone do
         ' not extend it. Once TimeLimit seconds have passed, every callback reply tells the client
         ' to close.
-        If UtilCommon.TimeExceeded(Session(CurVar) ,TimeLimit) Then
+        If QuaroRel.UtilCommon.TimeExceeded(Session(CurVar) ,TimeLimit) Then
             DataGridView.JSProperties("cpClose") = "1"
         End If
 

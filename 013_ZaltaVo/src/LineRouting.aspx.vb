@@ -59,7 +59,7 @@ Public Class LineRouting
                 SaveButton.Visible = False
             End If
         Catch ex As Exception
-            ShowEx(EditStatus, ex, Resources.MainResource.ErrorColon)
+            FlWeb.UtilDevex.ShowEx(EditStatus, ex, Resources.MainResource.ErrorColon)
             SaveButton.Visible = False
         End Try
     End Sub
@@ -88,7 +88,7 @@ Public Class LineRouting
             aConfigDB.UpdateDT(aDT)
             EditStatusPanel.JSProperties("cpClose") = "1"
         Catch ex As Exception
-            ShowEx(EditStatus, ex, Resources.MainResource.ErrorColon)
+            FlWeb.UtilDevex.ShowEx(EditStatus, ex, Resources.MainResource.ErrorColon)
         End Try
     End Sub
 

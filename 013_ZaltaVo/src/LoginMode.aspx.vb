@@ -32,7 +32,7 @@ Partial Public Class LoginMode
                 Display()
             End If
         Catch ex As Exception
-            ShowEx(Status, ex, Resources.MainResource.ErrorColon)
+            FlWeb.UtilDevex.ShowEx(Status, ex, Resources.MainResource.ErrorColon)
         End Try
     End Sub
 
@@ -73,7 +73,7 @@ Partial Public Class LoginMode
                 End If
             End If
         Catch ex As Exception
-            ShowEx(Status, ex, Resources.MainResource.ErrorColon)
+            FlWeb.UtilDevex.ShowEx(Status, ex, Resources.MainResource.ErrorColon)
         End Try
     End Sub
 
@@ -109,7 +109,7 @@ Partial Public Class LoginMode
             ' Shown whenever no exception occurred, even if neither table had a matching row.
             Status.Text = Resources.MainResource.DataSaved
         Catch ex As Exception
-            ShowEx(Status, ex, Resources.MainResource.ErrorColon)
+            FlWeb.UtilDevex.ShowEx(Status, ex, Resources.MainResource.ErrorColon)
         End Try
     End Sub
 

@@ -5,7 +5,7 @@ Imports FlWeb
 Partial Public Class MailTemplates
     Inherits System.Web.UI.Page
 
-    Dim aConfigDB As New ConfigDB
+    Dim aConfigDB As New FlShared.ConfigDB
     Dim aDT As DataTable
     Dim aRow As DataRow
     Dim aTable As String = "fl_mailtemplate"

@@ -17,7 +17,7 @@ Imports System.Web.UI.WebControls
 Partial Public Class Printers
     Inherits System.Web.UI.Page
 
-    Private aConfigDB As New ConfigDB
+    Private aConfigDB As New FlShared.ConfigDB
     Private aDT As DataTable
     Private aRow As DataRow
     Private aTable As String = "fl_printer"

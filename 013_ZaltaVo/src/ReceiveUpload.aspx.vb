@@ -11,7 +11,7 @@ Partial Public Class ReceiveUpload
         Dim lOkMsgUI As String
         Dim lFileUIList As String
         Dim lEmailAddr As String
-        Dim lConfigdb As ConfigDB
+        Dim lConfigdb As FlShared.ConfigDB
         Dim lFile As HttpPostedFile
         Dim lFileName As String
         Dim lFileKey As String
@@ -31,7 +31,7 @@ Partial Public Class ReceiveUpload
             End If
             lEmailAddr = Request("email")
             If lEmailAddr <> "" Then
-                lConfigdb = New ConfigDB
+                lConfigdb = New FlShared.ConfigDB
                 If lConfigdb.GetLocalUserFromEmail(lEmailAddr) IsNot Nothing Then
                     lFileName = ""
                     If Request.Files.Count > 0 Then
@@ -39,7 +39,7 @@ Partial Public Class ReceiveUpload
                         lFileKey = Request.Files.AllKeys(0)
                         lFile = Request.Files(lFileKey)
                         lFileName = lFile.FileName
-                        lFileName = UtilProc.ChangeExt(UtilCommon.GenUniqueTimeStamp & "~" & lEmailAddr & "~" & System.IO.Path.GetFileName(lFile.FileName), "tif")
+                        lFileName = UtilProc.ChangeExt(QuaroRel.UtilCommon.GenUniqueTimeStamp & "~" & lEmailAddr & "~" & System.IO.Path.GetFileName(lFile.FileName), "tif")
                         ' The email is part of the name, so a path separator in it would make
                         ' GetFileName differ and the upload is refused.
                         If System.IO.Path.GetFileName(lFileName) <> lFileName Then

@@ -60,7 +60,7 @@ Partial Public Class RemoteIDRouting
                 SaveButton.Visible = False
             End If
         Catch ex As Exception
-            ShowEx(EditStatus, ex, Resources.MainResource.ErrorColon)
+            FlWeb.UtilDevex.ShowEx(EditStatus, ex, Resources.MainResource.ErrorColon)
             SaveButton.Visible = False
         End Try
     End Sub
@@ -94,7 +94,7 @@ Partial Public Class RemoteIDRouting
             aConfigDB.UpdateDT(aDT)
             EditStatusPanel.JSProperties("cpClose") = "1"
         Catch ex As Exception
-            ShowEx(EditStatus, ex, Resources.MainResource.ErrorColon)
+            FlWeb.UtilDevex.ShowEx(EditStatus, ex, Resources.MainResource.ErrorColon)
         End Try
     End Sub
 

@@ -10,7 +10,7 @@ Imports System.Collections.Generic
 Public Class ScanFolderAvail
   Inherits System.Web.UI.Page
 
-  Private aConfigDB As New ConfigDB
+  Private aConfigDB As New FlShared.ConfigDB
   Private aDT As DataTable
   Private aTempDT As DataTable
   Private aRow As DataRow

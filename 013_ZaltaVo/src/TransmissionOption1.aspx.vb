@@ -59,7 +59,7 @@ Public Class TransmissionOption1
             ' Both checks apply only when WEB_SESSION is on. A missing session user, or a role
             ' that is not exactly "Admin" (case-sensitive), is redirected to Out.aspx.
             If UtilConstants.WEB_SESSION Then
-                UtilCommon.aSessionUser = CType(Session("User"), QuaroRel.User)
+                UtilCommon.aSessionUser = CType(Session("User"), User)
                 If UtilCommon.aSessionUser Is Nothing Then
                     Response.Redirect("Out.aspx")
                 End If

@@ -82,7 +82,7 @@ ByRef aGridView As GridView, ByVal isDate As Boolean, ByVal isSort As Boolean)
 	Public Sub SortGrid(ByRef aViewState As System.Web.UI.StateBag, ByVal e As System.Web.UI.WebControls.GridViewSortEventArgs)
 		aViewState("SortExp") = e.SortExpression
 		' The stored direction flips on every sort click, even when a different column is clicked.
-		aViewState("SortDir") = ObleTo.UtilBratetec.ToggleDir(aViewState("SortDir"))
+		aViewState("SortDir") = UtilBratetec.ToggleDir(aViewState("SortDir"))
 	End Sub
 
 	Public Function ChkBoxesHtml(ByVal aStr As String, ByVal aTextStr As String)

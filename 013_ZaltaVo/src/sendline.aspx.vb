@@ -3,7 +3,7 @@ Imports FlWeb
 
 Public Class SendLine
     Inherits System.Web.UI.Page
-    Private aConfigDB As New ConfigDB
+    Private aConfigDB As New FlShared.ConfigDB
     Private aDT As DataTable
     Private aRow As DataRow
     Private aTable As String = "fl_sendline"
