@@ -62,7 +62,7 @@ Module FluidMgr
                 ' is not sent.
                 If aValidation.IsUserValid(Trim(aMessage.Sender)) = False Then
                     RemarkUpdate("FAILURE", "Error:Invalid User Email Address.", aMessage)
-                    aModemProfile.IsEngaged = False
+                    aModem.IsEngaged = False
                     Exit Sub
 
                 End If
@@ -71,7 +71,7 @@ Module FluidMgr
                 atransmissionoption = aMessage.TransmissionOption
                 If atransmissionoption Is Nothing Then
                     RemarkUpdate("FAILURE", "Error:No Transmission Profile Assigned.", aMessage)
-                    aModemProfile.IsEngaged = False
+                    aModem.IsEngaged = False
                     Exit Sub
                 End If
 
@@ -82,11 +82,11 @@ Module FluidMgr
                         aModem = aModemMgr.GetPriorityModem()
                         UtilServiceMessage.DebugLog("ProcessMsgThread:Priority")
                     Case 2
-                        ' Rotation asks for the modem after lastModemOid. Nothing means the end
+                        ' Rotation asks for the modem after lastModemOid. Oid 0 means the end
                         ' was passed, so the search restarts from 0 to wrap around. The chosen oid
                         ' is kept for the next call.
                         aModem = aModemMgr.GetNextModem(lastModemOid)
-                        If aModem Is Nothing Then
+                        If aModem.oid = 0 Then
                             lastModemOid = 0
                             aModem = aModemMgr.GetNextModem(lastModemOid)
                         End If

@@ -3,7 +3,7 @@ Imports mCoreLib.mdlJMail
 Imports FluidPOP3
 Imports System.Configuration
 
-Partial Friend Class MaintenanceMgr
+Partial Public Class MaintenanceMgr
 
     ' Summary: Called by ValidateSMS class to process maimtenance commands 
     ' Module Attached With: Maintenance Email

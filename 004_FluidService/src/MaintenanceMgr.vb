@@ -1,6 +1,6 @@
 Imports ZaltaVo
 
-Public Class MaintenanceMgr
+Partial Public Class MaintenanceMgr
 
     Private aMessage As Message
     Private aTransmissionMgr As New TransmissionMgr

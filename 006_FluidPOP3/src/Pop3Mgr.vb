@@ -89,7 +89,7 @@ Public Class Pop3Mgr
                 stuff = streamreader.ReadLine
                 Do While stuff <> "."
                     stuff = streamreader.ReadLine
-                    line &= stuff & vbCrLf
+                    If stuff <> "." Then line &= stuff & vbCrLf
                 Loop
                 colMail.Add(line)
                 line = ""
