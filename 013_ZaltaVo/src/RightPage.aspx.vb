@@ -12,16 +12,16 @@ Partial Public Class RightPage
         aLicenseInfo = Session("LicenseInfo")
         ' A licence that cannot proceed wins over any role, so this is checked first.
         If Not aLicenseInfo("canproceed") Then
-            Response.Redirect("license.aspx")
+            Response.Redirect("License.aspx")
             Exit Sub
         End If
 
         Dim aUserRow As DataRow = Session("User")
         ' Only the Admin role reaches the dashboard; every other role goes to fminlog.aspx.
         If aUserRow("userrole") = "Admin" Then
-            Response.Redirect("dashboard.aspx")
+            Response.Redirect("DashBoard.aspx")
         Else
-            Response.Redirect("fminlog.aspx")
+            Response.Redirect("FMInLog.aspx")
         End If
     End Sub
 
