@@ -46,7 +46,7 @@ Public Class QueueMgr
         aSearch = New QuaroRel.Search("nexttrydate", "DateEnd", inEndDate, "AccessDate")
         aCollection.Add(aSearch)
 
-        aSearch = New QuaroRel.Search("active", "=", "TRUE", "Int")
+        aSearch = New QuaroRel.Search("active", "=", "1", "Int")
         aCollection.Add(aSearch)
 
         aFilter = GenSQL(aCollection, "WHERE")
