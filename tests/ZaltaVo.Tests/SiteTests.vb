@@ -1,0 +1,117 @@
+Imports DevExpress.Web.ASPxNavBar
+Imports Xunit
+
+' The site's own classes as its pages call them: login and the page checks (LoginMgr), the menu
+' trimmed by the licence, the licence page's key check, the fax queue (FaxmanMgr), the service
+' state text (Localizer). One class, since the page tests set HttpContext.Current.
+Public Class SiteTests
+
+    Public Sub New()
+        Dim aDest As String = FlShared.UtilElleVia.GetAppPath() & "db/"
+        IO.Directory.CreateDirectory(aDest)
+        IO.File.Copy(IO.Path.Combine(TestData.NewAppFolder(), "db", "config.mdb"), aDest & "config.mdb", True)
+    End Sub
+
+    Private Shared Function NewContext() As HttpContext
+        Dim aContext As New HttpContext(New HttpRequest("", "http://localhost/Menu.aspx", ""), New HttpResponse(New IO.StringWriter))
+        SessionStateUtility.AddHttpSessionStateToContext(aContext, New HttpSessionStateContainer("s", New SessionStateItemCollection, New HttpStaticObjectsCollection, 20, True, HttpCookieMode.UseCookies, SessionStateMode.InProc, False))
+        Return aContext
+    End Function
+
+    <Fact>
+    Public Sub LogsInTheSeededAdminAndRefusesAWrongPassword()
+        Dim aSession As HttpSessionState = NewContext().Session
+        Assert.False(LoginMgr.Login(aSession, "admin", "wrong"))
+        Assert.Null(aSession("User"))
+        Assert.True(LoginMgr.Login(aSession, "admin", "admin"))
+        Assert.Equal("Administrator", CType(aSession("User"), DataRow)("username"))
+        Assert.False(CBool(CType(aSession("LicenseInfo"), Hashtable)("canproceed")))
+    End Sub
+
+    <Fact>
+    Public Sub PageCheckLetsAUserThroughAndSendsAMissingSessionOut()
+        Dim aContext As HttpContext = NewContext()
+        LoginMgr.Login(aContext.Session, "admin", "admin")
+        LoginMgr.CheckAdminCurUser(aContext.Session, aContext.Response, False)
+        Assert.Null(aContext.Response.RedirectLocation)
+
+        aContext.Session.Clear()
+        LoginMgr.CheckCurUser(aContext.Session, aContext.Response, False)
+        Assert.Equal("/SessionOut.aspx", aContext.Response.RedirectLocation)
+    End Sub
+
+    ' Menu without its view: the navigation bar is five groups of four items, as in Menu.aspx;
+    ' Page_Load is wired by its Handles clause only, as web.config sets.
+    Private Class TestMenu
+        Inherits Menu
+
+        Protected Overrides ReadOnly Property SupportAutoEvents As Boolean = False
+
+        Public Function Show(ByVal inRole As String, ByVal inCanProceed As Boolean) As String
+            Navbar = New ASPxNavBar
+            For g As Integer = 0 To 4
+                Navbar.Groups.Add(New NavBarGroup With {.Text = "G" & g})
+                For i As Integer = 0 To 3
+                    Navbar.Groups(g).Items.Add(New NavBarItem With {.Text = "G" & g & "." & i})
+                Next
+            Next
+            Dim aUser As New DataTable
+            aUser.Columns.Add("usertype")
+            aUser.Columns.Add("userrole")
+            Dim aContext As HttpContext = NewContext()
+            aContext.Session("User") = aUser.Rows.Add("Local", inRole)
+            aContext.Session("LicenseInfo") = New Hashtable From {{"canproceed", inCanProceed}}
+            ProcessRequest(aContext)
+            Return String.Join(" ", Navbar.Groups.Select(Function(g) g.Text & ":" & String.Join(",", g.Items.Select(Function(i) i.Text))))
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub MenuHidesTheLicensedGroupsWithoutALicence()
+        Assert.Equal("G4:G4.2,G4.3", New TestMenu().Show("Admin", False))
+        Assert.Equal("G1:G1.0,G1.1,G1.2,G1.3 G4:G4.0,G4.1,G4.2,G4.3", New TestMenu().Show("Normal", True))
+    End Sub
+
+    Private Class TestLicense
+        Inherits License
+
+        Public Function Save(ByVal inKey As String) As String
+            OID = New HiddenField With {.Value = "-1"}
+            LicenseKey = New DevExpress.Web.ASPxEditors.ASPxTextBox With {.Text = inKey}
+            Status = New Label
+            StatusPanel = New DevExpress.Web.ASPxCallbackPanel.ASPxCallbackPanel
+            SaveRecord()
+            Return Status.Text
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub LicencePageRefusesAnInvalidKey()
+        Assert.Equal("The licence key is invalid.", New TestLicense().Save("ABCDE-12345-FGHIJ"))
+        Assert.Equal(0, New FlShared.ConfigDB().GetCount("fl_license"))
+    End Sub
+
+    <Fact>
+    Public Sub FaxQueueListsAFaxWaitingToGoAndCancelsIt()
+        Dim aFax As New DataTech.FaxManNet.Fax With {.FaxNumber = "5550100", .SendDateTime = Now.AddDays(1), .UserData = "<senderemail>ann@example.org</senderemail>"}
+        Dim aId As Integer = New DataTech.FaxManNet.FaxMan().SendFax(aFax)
+        Dim aMgr As New FaxmanMgr
+        Dim aUser As New DataTable
+        aUser.Columns.Add("userrole")
+        aUser.Columns.Add("email")
+
+        Assert.Contains(aId, aMgr.GetPendingFaxes("", "", "", aUser.Rows.Add("Normal", "ann@example.org")).Rows.Cast(Of DataRow).Select(Function(r) CInt(r("FaxId"))))
+        Assert.DoesNotContain(aId, aMgr.GetPendingFaxes("", "", "", aUser.Rows.Add("Normal", "bob@example.org")).Rows.Cast(Of DataRow).Select(Function(r) CInt(r("FaxId"))))
+        Assert.DoesNotContain(aId, aMgr.GetSendingFaxes("", "", "", Nothing).Rows.Cast(Of DataRow).Select(Function(r) CInt(r("FaxId"))))
+
+        aMgr.CancelFaxes(New List(Of Object) From {aId})
+        Assert.DoesNotContain(aId, aMgr.GetPendingFaxes("", "", "", Nothing).Rows.Cast(Of DataRow).Select(Function(r) CInt(r("FaxId"))))
+    End Sub
+
+    <Fact>
+    Public Sub FaxServiceStateIsAMessageUnlessItRuns()
+        Assert.Equal("", Localizer.FaxServiceStatus("Running"))
+        Assert.Contains("Stopped", Localizer.FaxServiceStatus("Stopped"))
+    End Sub
+
+End Class
