@@ -82,6 +82,7 @@ Namespace DevExpress.Web.ASPxEditors
 
         Public Sub New()
             TextMode = TextBoxMode.Date
+            Attributes("type") = "date"
         End Sub
 
         Public Property [Date] As DateTime
