@@ -11,6 +11,7 @@
         <table>
             <tr><td>User ID</td><td><asp:TextBox ID="UserID" runat="server" /></td></tr>
             <tr><td>Password</td><td><asp:TextBox ID="Password" runat="server" TextMode="Password" /></td></tr>
+            <tr><td></td><td><asp:CheckBox ID="SmsGateway" runat="server" Text="Fluid SMS Gateway" /></td></tr>
             <tr><td></td><td><asp:Button ID="LoginButton" runat="server" Text="Log in" /></td></tr>
         </table>
         <asp:Label ID="Status" runat="server" />

@@ -13,6 +13,7 @@ Public Class Login
     Protected WithEvents Password As Global.System.Web.UI.WebControls.TextBox
     Protected WithEvents LoginButton As Global.System.Web.UI.WebControls.Button
     Protected WithEvents Status As Global.System.Web.UI.WebControls.Label
+    Protected WithEvents SmsGateway As Global.System.Web.UI.WebControls.CheckBox
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         If Not IsPostBack Then Session.Abandon()
@@ -20,7 +21,10 @@ Public Class Login
 
     Protected Sub LoginButton_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles LoginButton.Click
         Try
-            If LoginMgr.Login(Session, Trim(UserID.Text), Password.Text) Then
+            If SmsGateway.Checked Then
+                Dim aPage As String = LoginMgr.LoginSMS(Session, Trim(UserID.Text), Password.Text)
+                If aPage <> "" Then Response.Redirect(aPage, False) Else Status.Text = Resources.MainResource.InvalidUser
+            ElseIf LoginMgr.Login(Session, Trim(UserID.Text), Password.Text) Then
                 Response.Redirect(MainPg, False)
             Else
                 Status.Text = Resources.MainResource.InvalidUser

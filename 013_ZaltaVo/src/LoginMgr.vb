@@ -24,6 +24,16 @@ Public Module LoginMgr
         Return True
     End Function
 
+    ''' <summary>SMS gateway login (fl_user of data\fluidcfg.mdb): the ZaltaVo.User goes into Session("User").
+    ''' Returns the page to open: LoginTasks, or the licence page while the licence does not allow; "" if refused.</summary>
+    Public Function LoginSMS(ByVal inSession As HttpSessionState, ByVal inUserID As String, ByVal inPassword As String) As String
+        Dim aUser As User = New UserMgr().GetUser(inUserID, inPassword)
+        If aUser Is Nothing Then Return ""
+        If Not New LicenseInfoMgr().GetLicenseInfo()("canproceed") Then Return ConfigureLicensePg
+        inSession(CurUser) = aUser
+        Return "LoginTasks.aspx"
+    End Function
+
     ''' <summary>Without a logged-in user the page goes to the session-out page.</summary>
     Public Sub CheckCurUser(ByVal inSession As HttpSessionState, ByVal inResponse As HttpResponse, ByVal inIsCallback As Boolean)
         If inSession(CurUser) Is Nothing Then SendTo(SessionOutPg, inResponse, inIsCallback)

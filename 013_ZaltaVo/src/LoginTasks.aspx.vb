@@ -9,8 +9,8 @@ Partial Public Class LoginTasks
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Dim aUserRole As String
         Try
+            aUser = Session("User")
             If WEB_SESSION Then
-                aUser = Session("User")
                 If aUser Is Nothing Then
                     Response.Redirect("Out.aspx", False)
                     Exit Sub
@@ -23,7 +23,7 @@ Partial Public Class LoginTasks
             If aUserRole = "Normal" Then
                 Response.Redirect("FMSendSMS.aspx", False)
             Else
-                Response.Redirect("MainFrame.aspx", False)
+                Response.Redirect("MainFrame.2.aspx", False)
             End If
 
         Catch ex As Exception
