@@ -116,7 +116,7 @@ Imports ZaltaVo
         'Local file database
         aDBServer.UserID = ""
         aDBServer.Password = ""
-        aDBServer.DBType = ZaltaVo.Constant.DataBaseType.ACCESSDB
+        aDBServer.DBType = ZaltaVo.UtilConstants.ACCESS_FLAG
         ' install_path is used as given, so it needs a trailing backslash: "C:\App\" gives
         ' "C:\App\data\fluidlog.mdb".
         aDBServer.Server = install_path + "data\fluidlog.mdb"
