@@ -18,6 +18,7 @@ Public Module UtilServiceMessage
 
     Public Sub SetDebugMode(ByVal value As Boolean)
         aLogger.DebugMode = value
+        aLogger.LogPath = UtilServiceConstants.App_Path()
     End Sub
 
     Public Sub ErrLog(ByVal EvtLogMsg As String)
