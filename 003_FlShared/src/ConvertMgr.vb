@@ -30,7 +30,7 @@ Public Class ConvertMgr
             'test source file should be tif
             If System.IO.File.Exists(inSrcFileName) Then
 
-                Dim sourceImage As New Bitmap(inSrcFileName)
+                Dim sourceImage As New Bitmap(inSrcFileName.Replace("\"c, "/"c))
                 Dim sizeData As New iTextSharp.text.Rectangle(sourceImage.Width, sourceImage.Height)
                 Dim doc As New Document(sizeData)
 

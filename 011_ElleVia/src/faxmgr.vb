@@ -351,7 +351,7 @@ Public Class FaxMgr
 
             ' Lines are keyed by port; two fl_modem rows with the same port make Add throw and
             ' stop the load.
-            lineHT.Add(aRow.Item("port"), aHT)
+            lineHT.Add(CInt(aRow.Item("port")), aHT)
 
         Next
 
@@ -427,7 +427,7 @@ Public Class FaxMgr
 
             ' The result is keyed by port, not line. Each entry holds the line number and its set
             ' of routed emails.
-            ht.Add(aRow.Item("port"), aHT2)
+            ht.Add(CInt(aRow.Item("port")), aHT2)
         Next
 
         Return ht

@@ -30,7 +30,7 @@ Namespace DataTech.FaxManNet
         Private Function Read(ByVal inFile As String) As List(Of Page)
             Dim aPages As New List(Of Page)
             If Path.GetExtension(inFile).ToUpper = ".PDF" Then
-                Using aDoc = DocLib.Instance.GetDocReader(inFile, New PageDimensions(PdfDpi / 72))
+                Using aDoc = DocLib.Instance.GetDocReader(inFile.Replace("\"c, "/"c), New PageDimensions(PdfDpi / 72))
                     For i As Integer = 0 To aDoc.GetPageCount() - 1
                         Using aPage = aDoc.GetPageReader(i)
                             aPages.Add(New Page With {.Width = aPage.GetPageWidth(), .Height = aPage.GetPageHeight(), .Dpi = PdfDpi, .Bgra = aPage.GetImage()})
