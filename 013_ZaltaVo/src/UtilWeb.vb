@@ -119,7 +119,7 @@ ByRef aGridView As GridView, ByVal isDate As Boolean, ByVal isSort As Boolean)
 	End Function
 
 	Public Function DocHtml(ByVal aDocID As String, ByVal aDocSrc As String)
-		Return "<a href=""ShowDocument.aspx?docid=" & aDocID & "&source=" & aDocSrc & """>" & FilePicHtml() & "</a>"
+		Return "<a href=""ShowDocument.aspx?docid=" & aDocID & "&docsrc=" & aDocSrc & """>" & FilePicHtml() & "</a>"
 	End Function
 
 	Public Function PopupTimeoutJS()
