@@ -27,3 +27,6 @@ CREATE TABLE fl_contactgroup (oid INTEGER PRIMARY KEY AUTOINCREMENT, groupname T
 -- The first administrator, and the service settings the SMS installer leaves (internal SMTP on); the script adds the fl_dbserver row.
 INSERT INTO fl_user (userid, pwd, username, usertype, userrole) VALUES ('admin', 'admin', 'Administrator', 'Local', 'Admin');
 INSERT INTO fl_sys_config (MaintTiming, ProcMsgTiming, UseIntSMTP, SmtpPort, Pop3Port, Pop3Timing) VALUES (1000, 5000, 1, 25, 110, 60000);
+-- The tags the SMS service fills in (004 Message.ProcessTag); the first three are, by oid, the parts words are replaced in (1 recipient, 2 body, 3 subject).
+INSERT INTO fl_tags (Tags, active, ReplaceMode) VALUES ('{RecipientNumber}', 1, 1), ('{MessageText}', 1, 1), ('{SubjectText}', 1, 1), ('{TimeStamp}', 1, 0), ('{UserName}', 1, 0), ('{UserEmailAddress}', 1, 0),
+  ('{CompanyContactFirstName}', 1, 0), ('{CompanyContactLastName}', 1, 0), ('{CompanyName}', 1, 0), ('{CompanyDepartment}', 1, 0), ('{CompanyFaxNo}', 1, 0), ('{CompanyMobileNo}', 1, 0);

@@ -16,7 +16,7 @@
             <tr><td colspan="2"><asp:RadioButton ID="AccessRadio" runat="server" GroupName="DBType" AutoPostBack="true" Text="Microsoft Access" />
                 <asp:RadioButton ID="SQLRadio" runat="server" GroupName="DBType" AutoPostBack="true" Text="Microsoft SQL Server" /></td></tr>
             <tr><td id="TDDBText" runat="server"></td><td><asp:TextBox ID="DBPath" runat="server" Width="400" /> <input id="AccessFile" runat="server" type="file" /></td></tr>
-            <tr><td id="TDAuth" runat="server" colspan="2"><asp:RadioButton ID="WinAuthRadio" runat="server" GroupName="Auth" AutoPostBack="true" Text="Windows" />
+            <tr><td id="TDAuth" runat="server" colspan="2"><asp:RadioButton ID="WinAuthRadio" runat="server" GroupName="Auth" Checked="true" AutoPostBack="true" Text="Windows" />
                 <asp:RadioButton ID="SQLAuthRadio" runat="server" GroupName="Auth" AutoPostBack="true" Text="SQL Server" /></td></tr>
             <tr><td id="TDUserName" runat="server">User name</td><td id="TDUserNameField" runat="server"><asp:TextBox ID="SQLUserID" runat="server" /></td></tr>
             <tr><td id="TDPwdLabel" runat="server">Password</td><td id="TDPwdField" runat="server"><asp:TextBox ID="SQLPassword" runat="server" /></td></tr>

@@ -124,11 +124,11 @@ Public Class FiltersMgr
 	End Function
 
 	Public Function IsInFilter(ByVal aTransmissionOid As String) As Boolean
-		aSQL = "SELECT * FROM Filter"
+		aSQL = "SELECT * FROM fl_filter"
 		aDT = GetDT(aSQL)
 		Dim aStr As Array
 		For Each aRow in aDT.Rows
-			aStr = Split(aRow("TansmissionOid"), ",")
+			aStr = Split(aRow("TransmissionOid"), ",")
 			Dim i As Integer
 			For i = 0 To UBound(aStr)
 				If Trim(aStr(i)) = Trim(aTransmissionOid) Then

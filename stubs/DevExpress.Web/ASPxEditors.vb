@@ -304,7 +304,8 @@ Namespace DevExpress.Web.ASPxEditors
 
         Protected Overrides Sub OnPreRender(ByVal e As EventArgs)
             MyBase.OnPreRender(e)
-            ClientObject.Register(Me, ClientInstanceName, Nothing)
+            Dim aValues As String = String.Join(",", Items.Select(Function(i) HttpUtility.JavaScriptStringEncode(Convert.ToString(i.Value), True)))
+            ClientObject.Register(Me, ClientInstanceName, Nothing, "GetValue:function(){return [" & aValues & "][document.getElementById('" & ClientID & "').selectedIndex];}")
         End Sub
     End Class
 

@@ -28,9 +28,11 @@ End Namespace
 
 Namespace DevExpress.Web.ASPxPopupControl
 
-    ''' <summary>A block shown on page load or by its client Show(), hidden by Hide().</summary>
+    ''' <summary>A block shown on page load or by its client Show(), hidden by Hide(); as a DevExpress
+    ''' callback keeps the page, a postback keeps the popup as the browser showed it.</summary>
     Public Class ASPxPopupControl
         Inherits Panel
+        Implements IPostBackDataHandler
 
         Public Property ClientInstanceName As String
 
@@ -52,9 +54,22 @@ Namespace DevExpress.Web.ASPxPopupControl
             End Set
         End Property
 
+        Protected Overrides Sub OnInit(ByVal e As EventArgs)
+            MyBase.OnInit(e)
+            Page.RegisterRequiresPostBack(Me)
+        End Sub
+
+        Public Function LoadPostData(ByVal postDataKey As String, ByVal postCollection As NameValueCollection) As Boolean Implements IPostBackDataHandler.LoadPostData
+            If postCollection(UniqueID & "$shown") IsNot Nothing Then ShowOnPageLoad = postCollection(UniqueID & "$shown") = "block"
+            Return False
+        End Function
+
+        Public Sub RaisePostDataChangedEvent() Implements IPostBackDataHandler.RaisePostDataChangedEvent
+        End Sub
+
         Protected Overrides Sub OnPreRender(ByVal e As EventArgs)
             MyBase.OnPreRender(e)
-            Dim aElement As String = "document.getElementById('" & ClientID & "').style.display="
+            Dim aElement As String = "document.getElementsByName('" & UniqueID & "$shown')[0].value=document.getElementById('" & ClientID & "').style.display="
             ClientObject.Register(Me, ClientInstanceName, Nothing, "Show:function(){" & aElement & "'block';},Hide:function(){" & aElement & "'none';}")
         End Sub
 
@@ -65,7 +80,7 @@ Namespace DevExpress.Web.ASPxPopupControl
         End Sub
 
         Protected Overrides Sub RenderContents(ByVal writer As HtmlTextWriter)
-            writer.Write("<div><b>" & HttpUtility.HtmlEncode(HeaderText) & "</b></div>")
+            writer.Write("<div><b>" & HttpUtility.HtmlEncode(HeaderText) & "</b></div><input type=""hidden"" name=""" & UniqueID & "$shown"" value=""" & If(ShowOnPageLoad, "block", "none") & """>")
             MyBase.RenderContents(writer)
         End Sub
     End Class
@@ -265,7 +280,7 @@ Namespace DevExpress.Web.ASPxUploadControl
         Public Property IsValid As Boolean = True
     End Class
 
-    ''' <summary>A file input; a postback that carries a file raises FileUploadComplete.</summary>
+    ''' <summary>A file input; its client Upload() posts the page back with the file and raises FileUploadComplete.</summary>
     Public Class ASPxUploadControl
         Inherits FileUpload
 
@@ -273,7 +288,12 @@ Namespace DevExpress.Web.ASPxUploadControl
 
         Protected Overrides Sub OnLoad(ByVal e As EventArgs)
             MyBase.OnLoad(e)
-            If Page.IsPostBack AndAlso HasFile Then RaiseEvent FileUploadComplete(Me, New FileUploadCompleteEventArgs(New UploadedFile(PostedFile)))
+            If Page.IsPostBack AndAlso Page.Request.Form("__EVENTTARGET") = UniqueID AndAlso HasFile Then RaiseEvent FileUploadComplete(Me, New FileUploadCompleteEventArgs(New UploadedFile(PostedFile)))
+        End Sub
+
+        Protected Overrides Sub OnPreRender(ByVal e As EventArgs)
+            MyBase.OnPreRender(e)
+            ClientObject.Register(Me, Nothing, Nothing, "Upload:function(){this.PerformCallback('');}")
         End Sub
     End Class
 
