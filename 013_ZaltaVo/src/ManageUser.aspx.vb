@@ -18,8 +18,8 @@ Partial Public Class ManageUser
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Try
+            aSessionUser = Session("User")
             If (WEB_SESSION) Then
-                aSessionUser = Session("User")
                 If (aSessionUser Is Nothing) Then
                     Response.Redirect("Out.aspx")
                 End If
@@ -59,7 +59,7 @@ Partial Public Class ManageUser
     Protected Sub DeleteData(ByVal e As DevExpress.Web.Data.ASPxDataDeletingEventArgs)
 
         Try
-            aMgr.DeleteUser(e.Values("oid"), aUser)
+            aMgr.DeleteUser(e.Values("oid"), aSessionUser)
         Catch ex As Exception
             ShowEx(Status, ex)
         End Try
