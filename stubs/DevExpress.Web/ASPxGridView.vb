@@ -312,7 +312,7 @@ Namespace DevExpress.Web.ASPxGridView
             If TypeOf DataSource Is DataView Then
                 BoundData = CType(DataSource, DataView).ToTable()
             Else
-                BoundData = CType(DataSource, DataTable)
+                BoundData = TryCast(DataSource, DataTable)
             End If
             ChildControlsCreated = False
         End Sub
