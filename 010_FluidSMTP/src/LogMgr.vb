@@ -20,6 +20,8 @@ Public Class LogMgr
 
     Public Sub SetDebugMode(ByVal debugmode As Boolean)
         aLogger.DebugMode = debugmode
+        aLogger.LogPath = aLogger.App_Path()
+        aProcessMgr.aLogger = aLogger
     End Sub
 
 

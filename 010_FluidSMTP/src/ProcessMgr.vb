@@ -4,7 +4,7 @@ Imports LumiSoft.Net
 
 Public Class ProcessMgr
     Dim aConfigDB As New ZaltaVo.AccessDB
-    Dim aLogger As New LogLib.Logger
+    Friend aLogger As New LogLib.Logger
 
     Const ContactGroupTB As String = "fl_contactgroup"
 
