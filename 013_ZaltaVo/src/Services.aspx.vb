@@ -258,7 +258,7 @@ Partial Public Class Services
                     End If
                 Next
 
-                Session("SvrErrList") = aSvcErrList
+                Session("SvcErrList") = aSvcErrList
 
             End If
         Catch ex As Exception
