@@ -256,7 +256,8 @@ Public Class ElleViaAttendant
                 aQueueMgr = New QueueMgr
                 ' A due time of 0 runs the first batch immediately. Later ticks are paced by the
                 ' callback itself.
-                QueueTimer = New Threading.Timer(AddressOf QueueTimer_Tick, Nothing, 0, QueueTimerDur)
+                QueueTimer = New Threading.Timer(AddressOf QueueTimer_Tick, Nothing, -1, QueueTimerDur)
+                QueueTimer.Change(0, QueueTimerDur)
 
             End If
         Else
@@ -323,7 +324,8 @@ Public Class ElleViaAttendant
                 aSendMailDB = New SendMailDB
                 ' Started after RunScanFolder whatever the outcome there, including a missing,
                 ' inactive or incomplete scan row.
-                NoticeTimer = New Threading.Timer(AddressOf NoticeTimer_Tick, Nothing, 0, NoticeTimerDur)
+                NoticeTimer = New Threading.Timer(AddressOf NoticeTimer_Tick, Nothing, -1, NoticeTimerDur)
+                NoticeTimer.Change(0, NoticeTimerDur)
 
             End If
 
