@@ -206,6 +206,9 @@ Public Module UtilProc
             Using aSvc As New ServiceController(inSvcName)
                 Return aSvc.Status.ToString()
             End Using
+        Catch ex As NotImplementedException
+            ' Mono has no service manager on Linux: mono-service holds <temp>/<service>.exe.lock while it runs one.
+            Return If(File.Exists(Path.Combine(Path.GetTempPath(), inSvcName & ".exe.lock")), "Running", "Stopped")
         Catch ex As Exception
             Return ex.Message
         End Try
