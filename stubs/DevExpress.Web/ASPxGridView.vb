@@ -260,6 +260,7 @@ Namespace DevExpress.Web.ASPxGridView
         Private aNewRow As Boolean
         Private aEditors As New Dictionary(Of String, WebControl)
         Private aEditForm As Control
+        Private aLastEditForm As Control
 
         Public Event AfterPerformCallback(ByVal sender As Object, ByVal e As ASPxGridViewAfterPerformCallbackEventArgs)
         Public Event CustomCallback(ByVal sender As Object, ByVal e As ASPxGridViewCustomCallbackEventArgs)
@@ -397,6 +398,7 @@ Namespace DevExpress.Web.ASPxGridView
         Protected Overrides Sub CreateChildControls()
             Controls.Clear()
             aEditors.Clear()
+            aLastEditForm = aEditForm
             aEditForm = Nothing
             Dim aTable As New Table With {.GridLines = GridLines.Both, .CellPadding = 3}
             Controls.Add(aTable)
@@ -436,12 +438,14 @@ Namespace DevExpress.Web.ASPxGridView
             If Templates.EditForm IsNot Nothing Then
                 Dim aCell As New TableCell With {.ColumnSpan = inCols.Count}
                 aRow.Cells.Add(aCell)
-                aEditForm = New GridViewEditFormTemplateContainer(Me, inIndex) With {.ID = "EditForm"}
+                ' As in DevExpress the template is instantiated once a request: a rebuild keeps its controls.
+                Dim aKeep As Boolean = aLastEditForm IsNot Nothing AndAlso CType(aLastEditForm, GridViewEditFormTemplateContainer).ItemIndex = inIndex
+                aEditForm = If(aKeep, aLastEditForm, New GridViewEditFormTemplateContainer(Me, inIndex) With {.ID = "EditForm"})
                 aCell.Controls.Add(aEditForm)
-                Templates.EditForm.InstantiateIn(aEditForm)
+                If Not aKeep Then Templates.EditForm.InstantiateIn(aEditForm)
                 aCell.Controls.Add(CommandLink("Update", "Update"))
                 aCell.Controls.Add(CommandLink("Cancel", "Cancel"))
-                RaiseEvent HtmlEditFormCreated(Me, New ASPxGridViewEditFormEventArgs)
+                If Not aKeep Then RaiseEvent HtmlEditFormCreated(Me, New ASPxGridViewEditFormEventArgs)
                 Return
             End If
             For Each c In inCols
