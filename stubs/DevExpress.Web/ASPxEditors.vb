@@ -28,6 +28,11 @@ Namespace DevExpress.Web.ASPxEditors
         Public Sub New()
             TextMode = TextBoxMode.MultiLine
         End Sub
+
+        ''' <summary>Without indentation: Mono indents the text area's content, which the browser keeps as text.</summary>
+        Protected Overrides Sub Render(ByVal writer As HtmlTextWriter)
+            MyBase.Render(New HtmlTextWriter(writer.InnerWriter))
+        End Sub
     End Class
 
     Public Class ASPxButtonEdit
