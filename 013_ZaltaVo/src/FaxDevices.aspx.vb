@@ -112,7 +112,7 @@ Public Class FaxDevices
                 PrintReceivePrinterList.SelectedItem = PrintReceivePrinterList.Items.FindByText(UtilCommon.FixNull(aRow("printreceiveprinter")))
 
                 PrintSend.Checked = CBool(UtilCommon.FixNull(aRow("printsend")))
-                PrintSendPrinterList.SelectedItem = PrintReceivePrinterList.Items.FindByText(UtilCommon.FixNull(aRow("printsendprinter")))
+                PrintSendPrinterList.SelectedItem = PrintSendPrinterList.Items.FindByText(UtilCommon.FixNull(aRow("printsendprinter")))
 
             Else
                 ' No rows found (this should not happen)
@@ -127,11 +127,11 @@ Public Class FaxDevices
     End Sub
 
     ''' <summary>
-    ''' Refreshes the cached monitor state after every modem change so later requests in this
-    ''' session read the new configuration.
+    ''' Refreshes the cached monitor state after every modem change so the line monitor reads the
+    ''' new configuration.
     ''' </summary>
     Public Sub UpdateSession()
-        Session("MonitorHT") = aConfigDB.GetMonitor()
+        Application("MonitorHT") = aConfigDB.GetMonitor()
     End Sub
 
     ' Save results back to DB
@@ -234,7 +234,7 @@ Public Class FaxDevices
                 'Set close flag
                 EditStatusPanel.JSProperties("cpClose") = "1"
 
-                ' Save new state to the session variable
+                ' Save new state to the application variable
                 UpdateSession()
 
             Else
@@ -382,7 +382,7 @@ Public Class FaxDevices
         ' Stage database changes are now complete
         aConfigDB.UpdateDT(aDT)
 
-        ' Save new state to the session variable
+        ' Save new state to the application variable
         UpdateSession()
 
     End Sub
