@@ -54,6 +54,24 @@ Public Class FaxLogDBTests
         Assert.Equal({"FAILURE", "SUCCESS"}, aDB.GetDTSort("fl_outfax", "oid").Rows.Cast(Of DataRow).Select(Function(r) CStr(r("status"))))
     End Sub
 
+    ' A logged TIFF gets a PDF beside it; a fax logged as PDF is made again from its TIFF.
+    <Fact>
+    Public Sub ConvertsListedFaxesToPdfBesideTheirTiff()
+        Dim aTif As String = aApp & "working/send/0000000001.tif"
+        Directory.CreateDirectory(Path.GetDirectoryName(aTif))
+        Using aPage As New Drawing.Bitmap(400, 600)
+            aPage.Save(aTif, Drawing.Imaging.ImageFormat.Tiff)
+            aPage.Save(aTif.Replace("01.tif", "02.tif"), Drawing.Imaging.ImageFormat.Tiff)
+        End Using
+        Dim aFirst As String = AddFax("fl_outfax", #12/1/2024#, "SUCCESS", "", aTif)
+        Dim aSecond As String = AddFax("fl_outfax", #12/1/2024#, "FAILURE", "", aTif.Replace("01.tif", "02.pdf"))
+
+        aDB.ConvPDF(aFirst & "," & aSecond, "send")
+
+        Assert.True(File.Exists(Path.ChangeExtension(aTif, "pdf")))
+        Assert.True(File.Exists(aTif.Replace("01.tif", "02.pdf")))
+    End Sub
+
 End Class
 
 Public Class ProcessDBTests

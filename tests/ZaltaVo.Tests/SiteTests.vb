@@ -3,7 +3,8 @@ Imports Xunit
 
 ' The site's own classes as its pages call them: login and the page checks (LoginMgr), the menu
 ' trimmed by the licence, the licence page's key check, the fax queue (FaxmanMgr), the service
-' state text (Localizer). One class, since the page tests set HttpContext.Current.
+' state text (Localizer), the log's document link, the line monitor. One class, since the page
+' tests set HttpContext.Current.
 Public Class SiteTests
 
     Public Sub New()
@@ -12,8 +13,8 @@ Public Class SiteTests
         IO.File.Copy(IO.Path.Combine(TestData.NewAppFolder(), "db", "config.mdb"), aDest & "config.mdb", True)
     End Sub
 
-    Private Shared Function NewContext() As HttpContext
-        Dim aContext As New HttpContext(New HttpRequest("", "http://localhost/Menu.aspx", ""), New HttpResponse(New IO.StringWriter))
+    Private Shared Function NewContext(Optional ByVal inQuery As String = "") As HttpContext
+        Dim aContext As New HttpContext(New HttpRequest("", "http://localhost/Menu.aspx", inQuery), New HttpResponse(New IO.StringWriter))
         SessionStateUtility.AddHttpSessionStateToContext(aContext, New HttpSessionStateContainer("s", New SessionStateItemCollection, New HttpStaticObjectsCollection, 20, True, HttpCookieMode.UseCookies, SessionStateMode.InProc, False))
         Return aContext
     End Function
@@ -106,6 +107,72 @@ Public Class SiteTests
 
         aMgr.CancelFaxes(New List(Of Object) From {aId})
         Assert.DoesNotContain(aId, aMgr.GetPendingFaxes("", "", "", Nothing).Rows.Cast(Of DataRow).Select(Function(r) CInt(r("FaxId"))))
+    End Sub
+
+    Private Class TestShowDocument
+        Inherits ShowDocument
+        Protected Overrides ReadOnly Property SupportAutoEvents As Boolean = False
+    End Class
+
+    <Fact>
+    Public Sub DocumentLinkOfTheLogOpensTheFax()
+        Dim aDB As String = FlShared.UtilElleVia.GetAppPath() & "db/"
+        IO.File.Copy(IO.Path.Combine(TestData.NewAppFolder(), "db", "faxlog.mdb"), aDB & "faxlog.mdb", True)
+        IO.File.WriteAllText(aDB & "fax.tif", "")
+        Dim aLog As New FlShared.FaxLogDB
+        Dim aDT As DataTable = aLog.GetEmptyDT("fl_infax", "oid")
+        aDT.Rows.Add(aDT.NewRow())
+        aDT.Rows(0)("filepath") = aDB & "fax.tif"
+        aLog.UpdateDT(aDT)
+        Dim aHref As String = Text.RegularExpressions.Regex.Match(UtilWeb.DocHtml(CStr(aLog.GetMaxOID("fl_infax")), "rcv"), "\?([^""]*)").Groups(1).Value
+        Dim aContext As HttpContext = NewContext(aHref)
+        LoginMgr.Login(aContext.Session, "admin", "admin")
+
+        Call New TestShowDocument().ProcessRequest(aContext)
+
+        Assert.Equal("file", aContext.Response.ContentType)
+    End Sub
+
+    ' The monitor page listens to the fax engine; a fax the engine sends shows on its line.
+    Private Class TestMonitor
+        Inherits FMMonitor
+        Protected Overrides ReadOnly Property SupportAutoEvents As Boolean = False
+
+        Public Sub Open(ByVal inContext As HttpContext)
+            DataGridView = New DevExpress.Web.ASPxGridView.ASPxGridView
+            ProcessRequest(inContext)
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub LineMonitorShowsTheFaxTheEngineSends()
+        Dim aConfig As New FlShared.ConfigDB
+        Dim aModems As DataTable = aConfig.GetEmptyDT("fl_modem", "oid")
+        Dim aModem As DataRow = aModems.NewRow()
+        aModems.Rows.Add(aModem)
+        aModem("line") = 1
+        aModem("port") = 1
+        aModem("send") = True
+        aConfig.UpdateDT(aModems)
+        Dim aContext As HttpContext = NewContext()
+        LoginMgr.Login(aContext.Session, "admin", "admin")
+        Call New TestMonitor().Open(aContext)
+
+        Dim aFile As String = FlShared.UtilElleVia.GetAppPath() & "db/page.tif"
+        Using aPage As New Drawing.Bitmap(200, 300)
+            aPage.Save(aFile, Drawing.Imaging.ImageFormat.Tiff)
+        End Using
+        Dim aFM As New DataTech.FaxManNet.FaxMan
+        aFM.SendFax(New DataTech.FaxManNet.Fax With {.FaxNumber = "5557000", .FaxFiles = New List(Of String) From {aFile}})
+        aFM.QueryLog("")
+
+        Dim aLine As DataRow = CType(aContext.Application("MonitorHT"), DataTable).Rows(0)
+        For i As Integer = 1 To 50
+            If CStr(aLine("faxno")) = "5557000" Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
+        Assert.Equal("5557000", aLine("faxno"))
+        Assert.Equal("1 of 1", aLine("pagesent"))
     End Sub
 
     <Fact>
