@@ -93,7 +93,7 @@ Partial Class sendmsg
             ' ERR 006.
             aDataTable.Rows.Add(aRow)
             aLogMgr.UpdateLog(aDataTable)
-        Catch ex As Exception
+        Catch ex As Exception When Not TypeOf ex Is Threading.ThreadAbortException
             Response.Write("ERR: 006, Unknown exception")
             Response.End()
         End Try

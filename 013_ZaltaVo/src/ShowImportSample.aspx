@@ -1,0 +1,1 @@
+<%@ Page Inherits="ZaltaVo.ShowImportSample" %>
