@@ -28,7 +28,7 @@
             <tr><td><dx:ASPxCheckBox ID="Schedule" runat="server" Text="Send on" /></td><td><dx:ASPxDateEdit ID="ScheduleDate" runat="server" /></td></tr>
             <tr><td><dx:ASPxLabel ID="ASPxLabel7" runat="server" Text="Sender" /></td><td><dx:ASPxLabel ID="SenderEmail" runat="server" /></td></tr>
         </table>
-        <dx:ASPxButton ID="SendButton" runat="server" Text="Send" OnClientClick="var f = document.getElementById('AttachmentFile'); if (f && f.value) AttachmentFile.Upload(); else StatusPanel.PerformCallback('send'); return false;" />
+        <dx:ASPxButton ID="SendButton" runat="server" Text="Send" OnClientClick="var f = document.getElementById('AttachmentFile'); if (f && f.value) window.AttachmentFile.Upload(); else StatusPanel.PerformCallback('send'); return false;" />
         <dx:ASPxHiddenField ID="Embed" runat="server" />
         <dx:ASPxCallbackPanel ID="StatusPanel" runat="server">
             <asp:Label ID="Status" runat="server" />
