@@ -77,7 +77,9 @@
         <dx:ASPxPopupControl ID="RoutingUsersPopup" runat="server" HeaderText="Route to users">
             <dx:ASPxCallbackPanel ID="ASPxCallbackPanel5" runat="server">
                 <dx:ASPxComboBox ID="UsersCombo" runat="server" />
-                <dx:ASPxListBox ID="UsersListBox" runat="server" SelectionMode="Multiple" />
+                <input type="button" value="Add" onclick="var c=document.getElementById('UsersCombo'); window.UsersListBox.AddItem(c.options[c.selectedIndex].text, window.UsersCombo.GetValue())" />
+                <dx:ASPxListBox ID="UsersListBox" runat="server" size="4" />
+                <input type="button" value="Remove" onclick="window.UsersListBox.RemoveItem(window.UsersListBox.GetSelectedIndex())" />
                 <asp:LinkButton ID="UpdateUsersBtn" runat="server" Text="OK" /> <asp:LinkButton ID="CancelUsersBtn" runat="server" Text="Cancel" />
                 <asp:Label ID="Label1" runat="server" />
             </dx:ASPxCallbackPanel>

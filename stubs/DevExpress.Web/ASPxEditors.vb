@@ -286,6 +286,12 @@ Namespace DevExpress.Web.ASPxEditors
         End Sub
 
         Public Function LoadPostData(ByVal postDataKey As String, ByVal postCollection As NameValueCollection) As Boolean Implements IPostBackDataHandler.LoadPostData
+            If postCollection(UniqueID & "$items") IsNot Nothing Then
+                Items.Clear()
+                For Each aItem As String In postCollection(UniqueID & "$items").Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
+                    Items.Add(Uri.UnescapeDataString(aItem.Split("|"c)(1)), Uri.UnescapeDataString(aItem.Split("|"c)(0)))
+                Next
+            End If
             SelectedIndexes.Clear()
             Dim aPosted As String = postCollection(UniqueID)
             If aPosted <> "" Then SelectedIndexes.AddRange(aPosted.Split(","c).Select(Function(s) CInt(s)))
@@ -330,6 +336,20 @@ Namespace DevExpress.Web.ASPxEditors
                 Return SelectedIndexes.Where(Function(i) i < Items.Count).Select(Function(i) Items(i)).ToList()
             End Get
         End Property
+
+        ''' <summary>Items added or removed in the browser (client AddItem, RemoveItem) reach the server in a hidden field.</summary>
+        Protected Overrides Sub OnPreRender(ByVal e As EventArgs)
+            MyBase.OnPreRender(e)
+            Dim aFind As String = "var s=document.getElementById('" & ClientID & "'),h=document.getElementsByName('" & UniqueID & "$items')[0];"
+            ClientObject.Register(Me, ClientInstanceName, Nothing, "GetSelectedIndex:function(){" & aFind & "return s.selectedIndex;}," &
+                "AddItem:function(t,v){" & aFind & "s.add(new Option(t,s.options.length));h.value+=','+encodeURIComponent(v)+'|'+encodeURIComponent(t);}," &
+                "RemoveItem:function(i){" & aFind & "if(i<0)return;var a=h.value.split(',').filter(function(x){return x;});a.splice(i,1);h.value=a.join(',');s.remove(i);for(i=0;i<s.options.length;i++)s.options[i].value=i;}")
+        End Sub
+
+        Protected Overrides Sub Render(ByVal writer As HtmlTextWriter)
+            MyBase.Render(writer)
+            writer.Write("<input type=""hidden"" name=""" & UniqueID & "$items"" value=""" & String.Join(",", Items.Select(Function(i) Uri.EscapeDataString(Convert.ToString(i.Value)) & "|" & Uri.EscapeDataString(i.Text))) & """>")
+        End Sub
     End Class
 
 End Namespace
