@@ -11,6 +11,7 @@ app=$(cd "$1" && pwd)
 dotnet build "$src/013_ZaltaVo/src/ZaltaVo.vbproj" -o "$app/web/bin"
 cp "$src"/013_ZaltaVo/src/*.aspx "$src/013_ZaltaVo/src/web.config" "$app/web/"
 mkdir -p "$app/web/doc" && cp "$src"/013_ZaltaVo/doc/* "$app/web/doc/"
+for d in doc template coverpage; do mkdir -p "$app/$d" && cp -n "$src/013_ZaltaVo/$d/"* "$app/$d/"; done
 sh "$src/scripts/create-data.sh" "$app"
 cat > "$app/lighttpd.conf" <<CONF
 server.document-root = "$app/web"

@@ -32,7 +32,7 @@
                         <dx:NavBarItem Text="Default Routing" NavigateUrl="Default_Routing.aspx" />
                         <dx:NavBarItem Text="Send Lines" NavigateUrl="sendline.aspx" />
                         <dx:NavBarItem Text="Cover Pages" NavigateUrl="Coverpages.aspx" />
-                        <dx:NavBarItem Text="Mail Templates" NavigateUrl="MailTemplates.aspx" />
+                        <dx:NavBarItem Text="Mail Templates" NavigateUrl="MailTemplates.aspx?type=0" />
                         <dx:NavBarItem Text="Document Conversion" NavigateUrl="DocConversion.aspx" />
                         <dx:NavBarItem Text="Printers" NavigateUrl="Printers.aspx" />
                     </Items>
