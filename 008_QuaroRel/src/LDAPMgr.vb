@@ -37,9 +37,8 @@ Public Class LDAPMgr
             ' search for users
             aEntry = New DirectoryEntry(LDAPPath(inRow("domainname")), inRow("userid"), inRow("userpassword"))
             aSearch = New DirectorySearcher(aEntry)
-            aSearch.Filter = "(&(&(objectClass=user)(objectCategory=person))sAMAccountName=*)"
+            aSearch.Filter = "(&(&(objectClass=user)(objectCategory=person))(sAMAccountName=*))"
             aSearch.PageSize = 500
-            aSearch.Sort = New SortOption("name", SortDirection.Ascending)
             aSearch.PropertiesToLoad.Add("objectGuid")
             aSearch.PropertiesToLoad.Add("samaccountname")
             aSearch.PropertiesToLoad.Add("name")
@@ -65,7 +64,9 @@ Public Class LDAPMgr
                     End If
                 Next
             End If
-            Return aResult
+            ' sorted by name here: Mono's DirectorySearcher has no Sort
+            aResult.DefaultView.Sort = "username"
+            Return aResult.DefaultView.ToTable()
         Else
             Return Nothing
         End If
@@ -80,18 +81,17 @@ Public Class LDAPMgr
         ' search for users
         aEntry = New DirectoryEntry(LDAPPath(inRow("domainname")), inRow("userid"), inRow("userpassword"))
         aSearch = New DirectorySearcher(aEntry)
-        aSearch.Filter = "(&(&(objectClass=user)(objectCategory=person))sAMAccountName=" + EscapeLDAPValue(inUserID) + ")"
+        aSearch.Filter = "(&(&(objectClass=user)(objectCategory=person))(sAMAccountName=" + EscapeLDAPValue(inUserID) + "))"
         aSearch.PageSize = 500
-        aSearch.Sort = New SortOption("name", SortDirection.Ascending)
         aSearch.PropertiesToLoad.Add("samaccountname")
         aSearchResults = aSearch.FindAll
         If Not aSearchResults Is Nothing AndAlso aSearchResults.Count > 0 AndAlso Not String.IsNullOrEmpty(inPassword) Then
             ' verify the password by binding with the user's own credentials
             Using aUserEntry As New DirectoryEntry(LDAPPath(inRow("domainname")), inUserID, inPassword)
                 Try
-                    Dim aNative As Object = aUserEntry.NativeObject
+                    aUserEntry.RefreshCache()
                     aResult = True
-                Catch ex As System.Runtime.InteropServices.COMException
+                Catch ex As Exception
                     aResult = False
                 End Try
             End Using
