@@ -100,7 +100,7 @@ Public Class ScanFolderAtt
     Private Sub OnCreated(ByVal source As Object, ByVal e As IO.FileSystemEventArgs)
 
         ' To prevent the problem of another application still has the old file handle, this Operation is delegated to the timer tick
-        QueueInput(e.FullPath)
+        QueueInput(System.IO.Path.Combine(source.Path, e.Name)) ' Mono's polling watcher gives Name as a full path and FullPath doubled
 
     End Sub
 
