@@ -206,17 +206,6 @@ Public Module UtilProc
             Using aSvc As New ServiceController(inSvcName)
                 Return aSvc.Status.ToString()
             End Using
-        Catch ex As NotImplementedException
-            ' Mono has no service manager on Linux: a service runs while a mono-service process runs its <name>.exe.
-            For Each aDir As String In Directory.GetDirectories("/proc")
-                Dim aCmd As String = ""
-                Try
-                    aCmd = File.ReadAllText(aDir & "/cmdline")
-                Catch
-                End Try
-                If aCmd.Contains("mono-service") AndAlso aCmd.Contains(inSvcName & ".exe" & vbNullChar) Then Return "Running"
-            Next
-            Return "Stopped"
         Catch ex As Exception
             Return ex.Message
         End Try

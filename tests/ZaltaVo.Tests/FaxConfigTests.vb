@@ -107,13 +107,19 @@ Partial Public Class SiteTests
     End Sub
 
     <Fact>
-    Public Sub FaxServiceRunsWhileMonoServiceRunsIt()
-        Assert.Equal("Stopped", QuaroRel.UtilProc.CheckSvcRun("NoSuchService" & Guid.NewGuid().ToString("N")))
-        Using aService As Process = Process.Start(New ProcessStartInfo("sh", "-c ""sleep 30; :"" mono-service ElleVia.exe") With {.UseShellExecute = False})
-            Threading.Thread.Sleep(200)
-            Assert.Equal("", Localizer.FaxServiceStatus(FlShared.UtilElleVia.CheckElleViaSvc()))
-            aService.Kill()
+    Public Sub FaxServiceCheckSeesOnlyTheElleViaOfThisFolder()
+        Assert.Contains("does not exist", QuaroRel.UtilProc.CheckSvcRun("NoSuchService"))
+        LinkCore()
+        Using aOther As Process = Process.Start(New ProcessStartInfo("sh", "-c ""sleep 30; :"" sh /usr/lib/mono/4.5/mono-service.exe /elsewhere/core/ElleVia.exe") With {.UseShellExecute = False})
+            Assert.Equal("Stopped", FlShared.UtilElleVia.CheckElleViaSvc())
+            aOther.Kill()
         End Using
+        Try
+            QuaroRel.UtilProc.StartSvc("ElleVia")
+            Assert.Equal("", Localizer.FaxServiceStatus(FlShared.UtilElleVia.CheckElleViaSvc()))
+        Finally
+            QuaroRel.UtilService.StopSvcWMI("ElleVia")
+        End Try
     End Sub
 
     <Fact>
