@@ -78,7 +78,7 @@ Imports FlWeb.UtilCassini
         ' AppPath is the parent folder of the path GetAssemblyPath returns, and the log, web, core
         ' and working paths are built under it.
         Dim AppPath As String = System.IO.Directory.GetParent(GetAssemblyPath).FullName
-        LogFile = AppPath & "\log\install.log"
+        LogFile = AppPath & "\log\install.txt"
 
         Try
             WriteLog("Install Run", LogFile, "")

@@ -37,7 +37,7 @@ Public Class InstallerTests
 
             Assert.Contains("/register " & aAppPath & "\web 9C5447D3-EDDB-4F52-9CE9-294FE7A0C21D default.aspx 8123 N/A", CassiniCalls())
             Assert.Contains("AppPath=" & aAppPath & "\core\FluidIntPrintCMD.exe", File.ReadAllText(aIni))
-            Dim aLog As String = File.ReadAllText(Path.Combine(aAppPath, "log", "install.log"))
+            Dim aLog As String = File.ReadAllText(Path.Combine(aAppPath, "log", "install.txt"))
             Assert.Contains("AppPort - 8123", aLog)
             Assert.Contains("FF Int added", aLog)
 
@@ -52,14 +52,21 @@ Public Class InstallerTests
 
     <Fact>
     Public Sub MyInstallerClassTurnsOnInternalSmtpAndWritesLogDbRow()
-        Dim aWeb As String = Path.Combine(TestData.NewAppFolder(), "web") & Path.DirectorySeparatorChar
-        Dim aInstaller As New MyInstallerClassDll.MyInstallerClass With {.Context = New InstallContext(Nothing, {"DP_TargetDir=" & aWeb})}
+        ' A folder name with capitals, set into Parameters as the setup host does (Mono's command-line parser lower-cases values).
+        Dim aApp As String = TestData.NewAppFolder()
+        Directory.Move(aApp, aApp & "-AppUp")
+        Dim aWeb As String = Path.Combine(aApp & "-AppUp", "web") & Path.DirectorySeparatorChar
+        Dim aInstaller As New MyInstallerClassDll.MyInstallerClass With {.Context = New InstallContext()}
+        aInstaller.Context.Parameters("DP_TargetDir") = aWeb
+        Dim aSysConfigMgr As New ZaltaVo.SysConfigMgr
+        aSysConfigMgr.SetConnectionStr(aWeb)
+        Dim aConfig As ZaltaVo.SysConfig = aSysConfigMgr.GetSysConfig()
+        aConfig.UseIntSMTP = False
+        aSysConfigMgr.UpdateSysConfig(aConfig)
 
         aInstaller.Install(New Hashtable)
 
         Assert.Contains(" 77E9B21F-3CC7-487F-91DF-AF320747135A default.aspx N/A", CassiniCalls())
-        Dim aSysConfigMgr As New ZaltaVo.SysConfigMgr
-        aSysConfigMgr.SetConnectionStr(aWeb)
         Assert.True(aSysConfigMgr.GetSysConfig().UseIntSMTP)
         Dim aDBMgr As New ZaltaVo.DBServerInfoMgr
         aDBMgr.SetConnStr(ZaltaVo.UtilConstants.ACCESS_DRIVER & aWeb & "data/fluidcfg.mdb;")
