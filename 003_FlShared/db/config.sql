@@ -41,3 +41,8 @@ CREATE TABLE fl_scanfolder (oid INTEGER PRIMARY KEY AUTOINCREMENT, sensorname TE
 -- The first administrator an install creates, and the mail-to-fax SMTP listener FluidMail starts from the first row.
 INSERT INTO fl_user (userid, userpassword, username, usertype, userrole) VALUES ('admin', 'admin', 'Administrator', 'Local', 'Admin');
 INSERT INTO fl_sys_config (UseIntSMTP, SmtpPort) VALUES (1, 25);
+-- The fax settings row the Receive Options page updates and FaxMgr loads (cover page, notices and file types as their defaults),
+-- the notices' mail server, and the default document rule the Document Conversion page keeps at oid 1.
+INSERT INTO fl_fmserver (coveroption, retries, retryinterval, noticereceived, noticesentsuccess, noticesentfailure, sentokfiletype, sentfailfiletype, rcvokfiletype) VALUES (0, 0, 0, 0, 0, 0, 0, 0, 0);
+INSERT INTO fl_mailserver (server, port) VALUES ('127.0.0.1', 25);
+INSERT INTO fl_conversion (oid, fileext, fileaction) VALUES (1, 'DOC', 0);

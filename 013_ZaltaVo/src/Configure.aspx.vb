@@ -42,6 +42,7 @@ Partial Public Class SystemConfiguration
         UsePOP3CBox.Checked = aSysConfig.UsePOP3
         SmtpPortTBox.Text = CStr(aSysConfig.SmtpPort)
         NeedAuthCBox.Checked = aSysConfig.NeedAuth
+        SmtpRemDupSenderCBox.Checked = aSysConfig.SmtpRemDupSender
         Pop3PortTBox.Text = CStr(aSysConfig.Pop3Port)
         Pop3TimingTBox.Text = CStr(aSysConfig.Pop3Timing)
     End Sub
@@ -66,6 +67,7 @@ Partial Public Class SystemConfiguration
         aSysConfig.UsePOP3 = UsePOP3CBox.Checked
         aSysConfig.SmtpPort = CInt(SmtpPortTBox.Text)
         aSysConfig.NeedAuth = NeedAuthCBox.Checked
+        aSysConfig.SmtpRemDupSender = SmtpRemDupSenderCBox.Checked
         aSysConfig.Pop3Port = CInt(Pop3PortTBox.Text)
         aSysConfig.Pop3Timing = CInt(Pop3TimingTBox.Text)
     End Sub

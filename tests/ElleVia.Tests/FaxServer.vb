@@ -34,10 +34,10 @@ Public MustInherit Class FaxServer
         aPort.Start()
         SetRow(Config, "fl_sys_config", "SmtpPort", CType(aPort.LocalEndpoint, IPEndPoint).Port)
         aPort.Stop()
-        Add(Config, "fl_fmserver", "faxid", "ElleVia", "companyname", "Example Ltd", "coveroption", 2, "noticereceived", 1, "noticesentsuccess", 1, "noticesentfailure", 1,
+        SetRow(Config, "fl_fmserver", "faxid", "ElleVia", "companyname", "Example Ltd", "coveroption", 2, "noticereceived", 1, "noticesentsuccess", 1, "noticesentfailure", 1,
             "sentokfiletype", 2, "sentfailfiletype", 0, "rcvokfiletype", 2)
         Add(Config, "fl_smtp_domain", "domainname", "fax.example.org")
-        Add(Config, "fl_mailserver", "server", "localhost", "port", 25, "fr_email", "fax@example.org", "fr_name", "Fax Server")
+        SetRow(Config, "fl_mailserver", "fr_email", "fax@example.org", "fr_name", "Fax Server")
         For Each aLine As Integer In {1, 2}
             Add(Config, "fl_modem", "line", aLine, "port", aLine, "send", True, "receive", True)
         Next

@@ -3,7 +3,7 @@ Imports Xunit
 
 ' The fax server configuration pages' jobs outside the pages: LDAP login and the LDAP user list
 ' against Debian's slapd (started here on 127.0.0.1), the fax-service check that guards the device
-' pages, the send-line and cover-page lists.
+' pages, the send-line and cover-page lists, the Receive Options page on fresh data.
 Partial Public Class SiteTests
 
     ''' <summary>slapd on a free port of 127.0.0.1 with a directory of AD-style accounts; slapd takes
@@ -104,6 +104,47 @@ Partial Public Class SiteTests
             Assert.Equal("uid=zoe,dc=ellevia,dc=test", aUsers.Rows(1)("userid"))
             Assert.Equal("zoe@example.org", aUsers.Rows(1)("email"))
         End Using
+    End Sub
+
+    Private Class TestReceiveOptions
+        Inherits FMReceiveOptions
+
+        ''' <summary>The settings as Display shows them, from the row it finds (-1 for none).</summary>
+        Public Function Shown() As String
+            OID = New HiddenField
+            NoticeReceived = New ASPxComboBox
+            RcvOkFileType = New ASPxComboBox
+            For i As Integer = 0 To 2
+                NoticeReceived.Items.Add(CStr(i), i)
+                RcvOkFileType.Items.Add(CStr(i), i)
+            Next
+            RcvOkFileName = New ASPxTextBox
+            RcvOkDel = New ASPxCheckBox
+            RcvOkDelDay = New ASPxTextBox
+            RcvOkDelHour = New ASPxTextBox
+            RcvOkDelMin = New ASPxTextBox
+            Status = New Label
+            Display()
+            Return String.Join(" ", OID.Value, NoticeReceived.Value, RcvOkFileType.Value, RcvOkFileName.Text, RcvOkDel.Checked, RcvOkDelDay.Text, RcvOkDelHour.Text, RcvOkDelMin.Text)
+        End Function
+
+        Public Sub Save()
+            Shown()
+            NoticeReceived.Value = 2
+            RcvOkFileType.Value = 2
+            RcvOkFileName.Text = "fax-{id}"
+            RcvOkDel.Checked = True
+            RcvOkDelDay.Text = "3"
+            SaveRecord()
+            Assert.Equal("Data saved.", Status.Text)
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub ReceiveOptionsSaveIsReadBackOnFreshData()
+        Assert.Equal("1 0 0  False   ", New TestReceiveOptions().Shown())
+        Call New TestReceiveOptions().Save()
+        Assert.Equal("1 2 2 fax-{id} True 3 0 0", New TestReceiveOptions().Shown())
     End Sub
 
     <Fact>

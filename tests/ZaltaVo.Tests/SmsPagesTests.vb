@@ -77,17 +77,27 @@ Partial Public Class SiteTests
             NeedAuthCBox = New CheckBox With {.Checked = True}
             UsePOP3CBox = New CheckBox
             DebugCBox = New CheckBox
+            SmtpRemDupSenderCBox = New CheckBox With {.Checked = True}
             SaveConfigBtn_Click(Nothing, EventArgs.Empty)
         End Sub
+
+        ''' <summary>"Remove duplicate senders" as Display shows it.</summary>
+        Public Function RemDupSenderShown() As Boolean
+            SmtpRemDupSenderCBox.Checked = False
+            Display()
+            Return SmtpRemDupSenderCBox.Checked
+        End Function
     End Class
 
     <Fact>
     Public Sub ConfigureSavesTheSettingsTheServicesRead()
-        SmsPage(New TestConfigure).Save()
+        Dim aPage As TestConfigure = SmsPage(New TestConfigure)
+        aPage.Save()
         Dim aConfig As SysConfig = New SysConfigMgr().GetSysConfig()
         Assert.Equal({3000, 2525, 2110, 30000}, {aConfig.ProcMsgTiming, aConfig.SmtpPort, aConfig.Pop3Port, aConfig.Pop3Timing})
         Assert.True(aConfig.UseIntSMTP AndAlso aConfig.NeedAuth AndAlso Not aConfig.UsePOP3)
         Assert.Equal("sms@example.com", aConfig.DefaultEmail)
+        Assert.True(aConfig.SmtpRemDupSender AndAlso aPage.RemDupSenderShown())
     End Sub
 
     <Fact>
