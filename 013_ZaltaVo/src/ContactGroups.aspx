@@ -14,7 +14,6 @@
                 <dx:GridViewCommandColumn ShowSelectCheckbox="true" ShowDeleteButton="true" />
                 <dx:GridViewDataTextColumn FieldName="groupname" Caption="Group" />
                 <dx:GridViewDataTextColumn Caption="Edit"><DataItemTemplate><a href="javascript:EditPopup.Show(); EditPanel.PerformCallback('<%# Eval("oid") %>')">Edit</a></DataItemTemplate></dx:GridViewDataTextColumn>
-                <dx:GridViewDataTextColumn Caption="Contacts"><DataItemTemplate><a href="ExportRecords.aspx?src=contacts&amp;srcid=<%# Eval("oid") %>">Export CSV</a></DataItemTemplate></dx:GridViewDataTextColumn>
             </Columns>
         </dx:ASPxGridView>
         <dx:ASPxPopupControl ID="EditPopup" runat="server" HeaderText="Contact Group">
