@@ -1,8 +1,10 @@
 ' Stand-in for the fax engine DataTech.FaxManNet.FaxMan: a plain device that keeps its queue and
 ' log as one XML file per fax in <application folder>/faxman/faxes (the folder beside core/ and
-' web/), so that the service and the web site see the same faxes. Each QueryLog first does the
-' device's work: a TIFF put into Server.ReceivePath becomes a received fax, and every queued fax
-' that is due goes out on a line that may send.
+' web/), so that the service and the web site see the same faxes. Each QueryLog (and each second
+' of an engine with FaxStatus listeners) first does the device's work: a TIFF put into
+' Server.ReceivePath becomes a received fax, every queued fax that is due goes out on a free line
+' that may send, and a fax on a line is logged as sent once PageSeconds per page have passed
+' (until then it is sending, and DeleteFax cancels it).
 Imports System.IO
 Imports System.Text.RegularExpressions
 Imports System.Threading
@@ -19,6 +21,7 @@ Namespace DataTech.FaxManNet
 
     Public Class FaxMan
         Private Const LineSpeed As Integer = 14400
+        Private Const PageSeconds As Integer = 5 ' how long a line takes to send one page
         Private Shared ReadOnly aGate As New Object
         Private Shared ReadOnly aSerializer As New XmlSerializer(GetType(Fax))
         Private Shared ReadOnly aWatched As New List(Of FaxMan) ' an engine with listeners reports for the life of the process
@@ -33,7 +36,7 @@ Namespace DataTech.FaxManNet
 
         Public Event ModemDetectCompleted(ByVal sender As Object)
 
-        ''' <summary>Raised for every fax whose state changed, found by looking at the folder each second.</summary>
+        ''' <summary>Raised for every fax whose state changed, found by looking at the folder each second, and for a fax cancelled on its line in this process.</summary>
         Public Custom Event FaxStatus As FaxEventHandler
             AddHandler(ByVal value As FaxEventHandler)
                 aHandlers = CType([Delegate].Combine(aHandlers, value), FaxEventHandler)
@@ -104,15 +107,23 @@ Namespace DataTech.FaxManNet
             Return aResult
         End Function
 
-        ''' <summary>Removes a fax, queued or logged, with its image.</summary>
+        ''' <summary>Removes a fax, queued, sending or logged, with its image.</summary>
         Public Sub DeleteFax(ByVal inFaxId As Integer)
+            Dim aFax As Fax
             SyncLock aGate
                 Using aLock As FileStream = Locked()
                     Dim aEntry As String = Path.Combine(aFaxFolder, inFaxId & ".xml")
-                    Dim aFax As Fax = LoadFax(aEntry)
+                    aFax = LoadFax(aEntry)
                     If aFax IsNot Nothing AndAlso aFax.Files <> "" Then File.Delete(aFax.Files)
                     File.Delete(aEntry)
                 End Using
+            End SyncLock
+            If aFax Is Nothing OrElse Not OnLine(aFax) Then Exit Sub
+            aFax.FaxStatus = FaxManNet.FaxStatus.FS_ABORTING ' the listeners in this process hear that its line gave it up
+            SyncLock aWatched
+                For Each aFM As FaxMan In aWatched
+                    aFM.Report(aFax)
+                Next
             End SyncLock
         End Sub
 
@@ -136,8 +147,13 @@ Namespace DataTech.FaxManNet
                 Using aLock As FileStream = Locked()
                     Dim aModems As List(Of Modem) = Modems.ToList()
                     If Server.AutoReceive AndAlso Directory.Exists(Server.ReceivePath) Then Receive(aLock, aModems.Find(Function(m) m.Receive))
-                    For Each aFax As Fax In LoadFaxes()
-                        If aFax.Log = FaxLog.Queued AndAlso aFax.SendDateTime <= Now Then Dial(aFax, aModems)
+                    Dim aFaxes As List(Of Fax) = LoadFaxes()
+                    For Each aFax As Fax In aFaxes
+                        If OnLine(aFax) AndAlso aFax.SentDateTime.AddSeconds(PageSeconds * aFax.TotalPages) <= Now Then
+                            HangUp(aFax)
+                        ElseIf aFax.Log = FaxLog.Queued AndAlso Not OnLine(aFax) AndAlso aFax.SendDateTime <= Now Then
+                            Dial(aFax, aModems.FindAll(Function(m) Not aFaxes.Exists(Function(f) OnLine(f) AndAlso f.SentPort = m.Port)))
+                        End If
                     Next
                 End Using
             End SyncLock
@@ -161,7 +177,7 @@ Namespace DataTech.FaxManNet
             Next
         End Sub
 
-        ' A fax goes out on its own port when that line may send, else on the first line that may.
+        ' A fax goes out on its own port when that line is free and may send, else on the first such line.
         Private Sub Dial(ByVal inFax As Fax, ByVal inModems As List(Of Modem))
             Dim aModem As Modem = inModems.Where(Function(m) m.Send).OrderBy(Function(m) m.Port <> inFax.Port).FirstOrDefault()
             If aModem Is Nothing Then Exit Sub
@@ -173,11 +189,20 @@ Namespace DataTech.FaxManNet
                 Finish(inFax, FaxLog.Failed, FaxError.FE_BAD_DIAL)
             Else
                 inFax.RemoteID = inFax.FaxNumber
-                inFax.PagesSent = inFax.TotalPages
-                inFax.PercentageComplete = 100
                 inFax.Speed = LineSpeed
-                Finish(inFax, FaxLog.Sent, FaxError.FE_OK)
+                inFax.FaxStatus = FaxManNet.FaxStatus.FS_PAGEDATA
+                SaveFax(inFax)
             End If
+        End Sub
+
+        Private Shared Function OnLine(ByVal inFax As Fax) As Boolean
+            Return inFax.Log = FaxLog.Queued AndAlso inFax.FaxStatus = FaxManNet.FaxStatus.FS_PAGEDATA
+        End Function
+
+        Private Sub HangUp(ByVal inFax As Fax)
+            inFax.PagesSent = inFax.TotalPages
+            inFax.PercentageComplete = 100
+            Finish(inFax, FaxLog.Sent, FaxError.FE_OK)
         End Sub
 
         Private Sub Finish(ByVal inFax As Fax, ByVal inLog As FaxLog, ByVal inError As FaxError)
@@ -190,13 +215,18 @@ Namespace DataTech.FaxManNet
         Private Sub Watch(ByVal inState As Object)
             Dim aNow As Date = Now
             Try
+                Process() ' a listening engine does the device's work each second
                 For Each aFile As String In Directory.GetFiles(aFaxFolder, "*.xml")
                     Dim aFax As Fax = If(File.GetLastWriteTime(aFile) >= aSeen, LoadFax(aFile), Nothing)
-                    If aFax IsNot Nothing Then RaiseEvent FaxStatus(Me, New FaxEventArgs With {.Fax = aFax})
+                    If aFax IsNot Nothing Then Report(aFax)
                 Next
             Catch ex As Exception
             End Try
             aSeen = aNow
+        End Sub
+
+        Private Sub Report(ByVal inFax As Fax)
+            RaiseEvent FaxStatus(Me, New FaxEventArgs With {.Fax = inFax})
         End Sub
 
         ' The file "lastid" is both the lock between processes and the last fax id given out.

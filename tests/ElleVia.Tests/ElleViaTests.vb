@@ -18,6 +18,14 @@ Public Class ElleViaTests
         Call New ReceiveMailDB().BatchProcEmail()
     End Sub
 
+    ''' <summary>Waits until the engine's lines have sent the faxes on them.</summary>
+    Private Sub WaitSent()
+        For i As Integer = 1 To 100
+            If Not fx.QueryLog("Log=1").Exists(Function(f) f.FaxStatus <> FaxStatus.FS_WSEND) Then Exit Sub
+            Threading.Thread.Sleep(200)
+        Next
+    End Sub
+
     Private Function Notices() As String()
         Return Rows(Mails, "fl_sendmail").Select(Function(r) CStr(r("recipients"))).ToArray()
     End Function
@@ -87,6 +95,7 @@ Public Class ElleViaTests
             {"host", "localhost"}, {"port", Smtp.Port}, {"schedule", ""}}
         FaxLog.SendFax(aSetting, "5551000", CStr(aContact), New List(Of Attachment) From {New Attachment(Document("order.pdf"))})
         Call New ReceiveMailDB().BatchProcEmail()
+        WaitSent()
 
         Dim aTemp As DataRow() = Rows(FaxLog, "fl_outtemp")
         Assert.Equal({"5551000", "5553000"}, aTemp.Select(Function(r) CStr(r("faxnumber"))))
@@ -131,6 +140,7 @@ Public Class ElleViaTests
         Start()
         MailToFax("alice@example.org", "quote.pdf")
         fx.SendFax(New Fax With {.UserData = "<senderemail>bob@example.org</senderemail>", .FaxFiles = New List(Of String) From {Document("memo.tif")}})
+        WaitSent()
         Call New ProcessMgr().BatchProcFaxOut()
 
         Dim aOut As DataRow() = Rows(FaxLog, "fl_outfax")

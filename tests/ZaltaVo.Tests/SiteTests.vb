@@ -172,7 +172,7 @@ Public Class SiteTests
             Threading.Thread.Sleep(100)
         Next
         Assert.Equal("5557000", aLine("faxno"))
-        Assert.Equal("1 of 1", aLine("pagesent"))
+        Assert.Equal("Sending page data", aLine("status"))
     End Sub
 
     <Fact>
