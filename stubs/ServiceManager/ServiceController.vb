@@ -104,10 +104,11 @@ Namespace System.ServiceProcess
             Dim aExe As String = Program()
             If ProcessId(aExe) <> 0 Then Throw New InvalidOperationException("An instance of the service " & ServiceName & " is already running.")
             Dim aDir As String = Path.GetDirectoryName(aExe)
+            Dim aLock As String = Path.ChangeExtension(aExe, ".lock")
             ' mono-service refuses to start while a lock file is there; one left by a process killed before its
             ' signal handler was set up is stale, since no process runs the program.
-            File.Delete(Path.ChangeExtension(aExe, ".lock"))
-            Dim aInfo As New ProcessStartInfo("mono-service", String.Format("-d:""{0}"" -l:""{1}"" ""{2}""", aDir, Path.ChangeExtension(aExe, ".lock"), aExe))
+            File.Delete(aLock)
+            Dim aInfo As New ProcessStartInfo("mono-service", String.Format("-d:""{0}"" -l:""{1}"" ""{2}""", aDir, aLock, aExe))
             aInfo.UseShellExecute = False
             aInfo.EnvironmentVariables("MONO_IOMAP") = "all"
             aInfo.EnvironmentVariables.Remove("MONO_PATH")
@@ -116,11 +117,18 @@ Namespace System.ServiceProcess
                 aProcess.WaitForExit()
                 If aProcess.ExitCode <> 0 Then Throw New InvalidOperationException("mono-service could not start " & aExe & ".")
             End Using
-            ' Waits (up to 30 s) while the service starts: mono-service catches SIGTERM once OnStart has run,
-            ' so that a stop from then on runs OnStop.
+            ' Waits while the service starts: mono-service catches SIGTERM once OnStart has run, so that a stop
+            ' from then on runs OnStop.
+            WaitUntil(Function()
+                          Dim aId As Integer = ProcessId(aExe)
+                          Return aId = 0 OrElse CatchesTerm(aId)
+                      End Function)
+        End Sub
+
+        ''' <summary>Polls inDone every 100 ms, for up to 30 s.</summary>
+        Private Shared Sub WaitUntil(ByVal inDone As Func(Of Boolean))
             For i As Integer = 1 To 300
-                Dim aId As Integer = ProcessId(aExe)
-                If aId = 0 OrElse CatchesTerm(aId) Then Exit For
+                If inDone() Then Exit For
                 Threading.Thread.Sleep(100)
             Next
         End Sub
@@ -143,10 +151,7 @@ Namespace System.ServiceProcess
                 Throw New InvalidOperationException("The service " & ServiceName & " has not been started.")
             End If
             Syscall.kill(aId, Signum.SIGTERM)
-            For i As Integer = 1 To 300
-                If ProcessId(aExe) = 0 Then Exit For
-                Threading.Thread.Sleep(100)
-            Next
+            WaitUntil(Function() ProcessId(aExe) = 0)
         End Sub
 
         ''' <summary>The account the service logs on as.</summary>
