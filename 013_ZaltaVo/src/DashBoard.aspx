@@ -31,5 +31,9 @@
             <a href="javascript:StatusPanel.PerformCallback('')">Refresh</a>
         </dx:ASPxRoundPanel>
     </form>
+    <script>
+        // After Start, Stop or Restart (cpClose "0") each poll ('') redraws, until the code-behind sends cpClose "1".
+        if (StatusPanel.cpClose != '1') setTimeout(function () { StatusPanel.PerformCallback(''); }, 2000);
+    </script>
 </body>
 </html>

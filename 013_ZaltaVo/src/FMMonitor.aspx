@@ -23,5 +23,9 @@
             <asp:Label ID="Status" runat="server" />
         </dx:ASPxCallbackPanel>
     </form>
+    <script>
+        // Each poll ('') redraws the grid until the code-behind sends cpClose "1" (its TimeLimit is over); Refresh starts again.
+        if (DataGridView.cpClose != '1') setTimeout(function () { DataGridView.PerformCallback(''); }, 2000);
+    </script>
 </body>
 </html>

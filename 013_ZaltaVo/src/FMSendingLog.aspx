@@ -31,5 +31,9 @@
         </dx:ASPxGridView>
         <dx:ASPxHiddenField ID="Embed" runat="server" />
     </form>
+    <script>
+        // Each poll ('') redraws the grid until the code-behind sends cpClose "1" (its TimeLimit is over); Refresh starts again.
+        if (DataGridView.cpClose != '1') setTimeout(function () { DataGridView.PerformCallback(''); }, 2000);
+    </script>
 </body>
 </html>

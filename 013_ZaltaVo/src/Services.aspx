@@ -44,5 +44,12 @@
             </dx:PopupControlContentControl>
         </dx:ASPxPopupControl>
     </form>
+    <script>
+        // The code-behind's refresh loop: each poll ('') redraws the grid until it sends cpClose "1" (two minutes after
+        // the page's window or the last action began). A poll waits while the logon popup is open; Save closes it.
+        function poll() { if (document.getElementById('EditPopup').style.display == 'none') DataGridView.PerformCallback(''); else setTimeout(poll, 2000); }
+        if (EditStatusPanel.cpClose == '1') { EditPopup.Hide(); DataGridView.PerformCallback(''); }
+        else if (DataGridView.cpClose != '1') setTimeout(poll, 2000);
+    </script>
 </body>
 </html>
