@@ -48,5 +48,6 @@
         <asp:HiddenField ID="OID" runat="server" />
         <dx:ASPxHiddenField ID="Embed" runat="server" />
     </form>
+    <script>if (EditStatusPanel.cpClose == '1') { EditPopup.Hide(); DataGridView.PerformCallback(''); }</script>
 </body>
 </html>
