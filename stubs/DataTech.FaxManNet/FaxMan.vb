@@ -3,11 +3,13 @@
 ' web/), so that the service and the web site see the same faxes. Each QueryLog (and each second
 ' of an engine with FaxStatus listeners) first does the device's work: a TIFF put into
 ' Server.ReceivePath becomes a received fax, every queued fax that is due goes out on a free line
-' that may send, and a fax on a line is logged as sent once PageSeconds per page have passed
-' (until then it is sending, and DeleteFax cancels it).
+' that may send, and a fax on a line counts a page sent each PageSeconds and is logged as sent
+' after its last page (until then it is sending, and DeleteFax cancels it). Every change of a fax
+' is also appended to the file "changes", which listening engines read in order.
 Imports System.IO
 Imports System.Text.RegularExpressions
 Imports System.Threading
+Imports System.Xml
 Imports System.Xml.Serialization
 
 Namespace DataTech.FaxManNet
@@ -24,24 +26,29 @@ Namespace DataTech.FaxManNet
         Private Const PageSeconds As Integer = 5 ' how long a line takes to send one page
         Private Shared ReadOnly aGate As New Object
         Private Shared ReadOnly aSerializer As New XmlSerializer(GetType(Fax))
+        Private Shared ReadOnly aRecord As New XmlWriterSettings With {.OmitXmlDeclaration = True, .Encoding = New Text.UTF8Encoding(False)}
         Private Shared ReadOnly aWatched As New List(Of FaxMan) ' an engine with listeners reports for the life of the process
         Friend ReadOnly Folder As String
         Private ReadOnly aFaxFolder As String
         Private aShutdown As Boolean
         Private aHandlers As FaxEventHandler
         Private aWatch As Timer
-        Private aSeen As Date
+        Private aRead As Long ' how far this engine has read the changes
 
         Public ReadOnly Property Server As New Server
 
         Public Event ModemDetectCompleted(ByVal sender As Object)
 
-        ''' <summary>Raised for every fax whose state changed, found by looking at the folder each second, and for a fax cancelled on its line in this process.</summary>
+        ''' <summary>Raised for every change of a fax in any process (a fax cancelled on its line too), in order, read from the changes each second.</summary>
         Public Custom Event FaxStatus As FaxEventHandler
             AddHandler(ByVal value As FaxEventHandler)
                 aHandlers = CType([Delegate].Combine(aHandlers, value), FaxEventHandler)
                 If aWatch Is Nothing Then
-                    aSeen = Now
+                    SyncLock aGate
+                        Using aLock As FileStream = Locked()
+                            aRead = If(File.Exists(Changes), New FileInfo(Changes).Length, 0) ' it hears the changes from now on
+                        End Using
+                    End SyncLock
                     SyncLock aWatched
                         aWatched.Add(Me)
                     End SyncLock
@@ -116,14 +123,10 @@ Namespace DataTech.FaxManNet
                     aFax = LoadFax(aEntry)
                     If aFax IsNot Nothing AndAlso aFax.Files <> "" Then File.Delete(aFax.Files)
                     File.Delete(aEntry)
+                    If aFax Is Nothing OrElse Not OnLine(aFax) Then Exit Sub
+                    aFax.FaxStatus = FaxManNet.FaxStatus.FS_ABORTING ' the listeners hear that its line gave it up
+                    Record(aFax)
                 End Using
-            End SyncLock
-            If aFax Is Nothing OrElse Not OnLine(aFax) Then Exit Sub
-            aFax.FaxStatus = FaxManNet.FaxStatus.FS_ABORTING ' the listeners in this process hear that its line gave it up
-            SyncLock aWatched
-                For Each aFM As FaxMan In aWatched
-                    aFM.Report(aFax)
-                Next
             End SyncLock
         End Sub
 
@@ -149,9 +152,16 @@ Namespace DataTech.FaxManNet
                     If Server.AutoReceive AndAlso Directory.Exists(Server.ReceivePath) Then Receive(aLock, aModems.Find(Function(m) m.Receive))
                     Dim aFaxes As List(Of Fax) = LoadFaxes()
                     For Each aFax As Fax In aFaxes
-                        If OnLine(aFax) AndAlso aFax.SentDateTime.AddSeconds(PageSeconds * aFax.TotalPages) <= Now Then
-                            HangUp(aFax)
-                        ElseIf aFax.Log = FaxLog.Queued AndAlso Not OnLine(aFax) AndAlso aFax.SendDateTime <= Now Then
+                        If OnLine(aFax) Then
+                            Dim aPages As Integer = CInt(Int((Now - aFax.SentDateTime).TotalSeconds / PageSeconds))
+                            If aPages >= aFax.TotalPages Then
+                                HangUp(aFax)
+                            ElseIf aPages > aFax.PagesSent Then
+                                aFax.PagesSent = aPages
+                                aFax.PercentageComplete = CInt(100 * aPages / aFax.TotalPages)
+                                SaveFax(aFax)
+                            End If
+                        ElseIf aFax.Log = FaxLog.Queued AndAlso aFax.SendDateTime <= Now Then
                             Dial(aFax, aModems.FindAll(Function(m) Not aFaxes.Exists(Function(f) OnLine(f) AndAlso f.SentPort = m.Port)))
                         End If
                     Next
@@ -213,16 +223,23 @@ Namespace DataTech.FaxManNet
         End Sub
 
         Private Sub Watch(ByVal inState As Object)
-            Dim aNow As Date = Now
+            Dim aFaxes As New List(Of Fax)
             Try
                 Process() ' a listening engine does the device's work each second
-                For Each aFile As String In Directory.GetFiles(aFaxFolder, "*.xml")
-                    Dim aFax As Fax = If(File.GetLastWriteTime(aFile) >= aSeen, LoadFax(aFile), Nothing)
-                    If aFax IsNot Nothing Then Report(aFax)
-                Next
+                SyncLock aGate
+                    Using aLock As FileStream = Locked(), aStream As New FileStream(Changes, FileMode.OpenOrCreate, FileAccess.Read, FileShare.ReadWrite)
+                        aStream.Position = aRead
+                        aRead = aStream.Length
+                        Using aReader As XmlReader = XmlReader.Create(aStream, New XmlReaderSettings With {.ConformanceLevel = ConformanceLevel.Fragment})
+                            While aReader.MoveToContent() = XmlNodeType.Element
+                                aFaxes.Add(CType(aSerializer.Deserialize(aReader), Fax))
+                            End While
+                        End Using
+                    End Using
+                End SyncLock
             Catch ex As Exception
             End Try
-            aSeen = aNow
+            aFaxes.ForEach(AddressOf Report)
         End Sub
 
         Private Sub Report(ByVal inFax As Fax)
@@ -261,7 +278,21 @@ Namespace DataTech.FaxManNet
                 aSerializer.Serialize(aStream, inFax)
             End Using
             ReplaceFile(aEntry & ".tmp", aEntry)
+            Record(inFax)
         End Sub
+
+        ' Appends a change of a fax to the changes, under the lock.
+        Private Sub Record(ByVal inFax As Fax)
+            Using aStream As New FileStream(Changes, FileMode.Append, FileAccess.Write, FileShare.ReadWrite), aWriter As XmlWriter = XmlWriter.Create(aStream, aRecord)
+                aSerializer.Serialize(aWriter, inFax)
+            End Using
+        End Sub
+
+        Private ReadOnly Property Changes As String
+            Get
+                Return Path.Combine(Folder, "changes")
+            End Get
+        End Property
 
         Private Function LoadFax(ByVal inEntry As String) As Fax
             Try
