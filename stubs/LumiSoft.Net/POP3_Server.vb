@@ -152,8 +152,8 @@ Namespace LumiSoft.Net.POP3.Server
                     Case "T-NOOP"
                         c.Send("+OK")
                     Case "A-QUIT", "T-QUIT"
-                        For Each aDeleted As POP3_Message In If(aBox?.List, New List(Of POP3_Message))
-                            If aDeleted.Deleted Then RaiseEvent DeleteMessage(Me, New DeleteMessage_EventArgs With {.MessageID = aDeleted.ID})
+                        For Each aMessage As POP3_Message In If(aBox?.List, New List(Of POP3_Message))
+                            If aMessage.Deleted Then RaiseEvent DeleteMessage(Me, New DeleteMessage_EventArgs With {.MessageID = aMessage.ID})
                         Next
                         c.Send("+OK Bye")
                         Return

@@ -63,7 +63,7 @@ Namespace System.ServiceProcess
                         For Each aType As Type In Reflection.Assembly.LoadFrom(inExe).GetTypes()
                             Dim aRun As Object() = aType.GetCustomAttributes(GetType(ComponentModel.RunInstallerAttribute), False)
                             If aRun.Length = 0 OrElse Not CType(aRun(0), ComponentModel.RunInstallerAttribute).RunInstaller Then Continue For
-                            For Each aInstaller As Object In CType(Activator.CreateInstance(aType), Object).Installers
+                            For Each aInstaller As Object In Activator.CreateInstance(aType).Installers
                                 If aInstaller.GetType().Name = "ServiceInstaller" Then aNames(inExe) = aInstaller.ServiceName
                             Next
                         Next
