@@ -79,8 +79,7 @@ Public Class ProcessDBTests
 
     <Fact>
     Public Sub HandsOutIncreasingFaxIds()
-        Dim aDB As New ProcessDB
-        Assert.Equal("0000000001", aDB.GetNextFaxIDStr())
+        Assert.Equal("0000000001", New ProcessDB().GetNextFaxIDStr())
         Assert.Equal("0000000002", New ProcessDB().GetNextFaxIDStr())
     End Sub
 

@@ -45,14 +45,14 @@ Friend Class LineResponder
 
     ''' <summary>An SMTP server that takes every mail.</summary>
     Public Shared Function Smtp() As LineResponder
-        Dim inData As Boolean = False
+        Dim aInData As Boolean = False
         Return New LineResponder("220 ready", Function(aLine)
-                                                  If inData Then
-                                                      inData = aLine <> "."
-                                                      Return If(inData, Nothing, "250 queued")
+                                                  If aInData Then
+                                                      aInData = aLine <> "."
+                                                      Return If(aInData, Nothing, "250 queued")
                                                   End If
-                                                  inData = aLine = "DATA"
-                                                  Return If(inData, "354 go on", If(aLine = "QUIT", "221 bye", "250 OK"))
+                                                  aInData = aLine = "DATA"
+                                                  Return If(aInData, "354 go on", If(aLine = "QUIT", "221 bye", "250 OK"))
                                               End Function)
     End Function
 

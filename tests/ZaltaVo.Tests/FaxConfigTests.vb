@@ -45,8 +45,7 @@ Partial Public Class SiteTests
 
         ''' <summary>fl_ldapserver as the Login Mode page saves it (server from its settings, admin bind).</summary>
         Public Sub SaveServer()
-            Dim aPage As New TestLoginMode
-            aPage.Save("127.0.0.1:" & Port & "/dc=ellevia,dc=test", "cn=admin,dc=ellevia,dc=test", "secret")
+            Call New TestLoginMode().Save("127.0.0.1:" & Port & "/dc=ellevia,dc=test", "cn=admin,dc=ellevia,dc=test", "secret")
         End Sub
 
         Public Sub Dispose() Implements IDisposable.Dispose

@@ -116,13 +116,13 @@ Public Class SiteTests
 
     <Fact>
     Public Sub DocumentLinkOfTheLogOpensTheFax()
-        Dim aDB As String = FlShared.UtilElleVia.GetAppPath() & "db/"
-        IO.File.Copy(IO.Path.Combine(TestData.NewAppFolder(), "db", "faxlog.mdb"), aDB & "faxlog.mdb", True)
-        IO.File.WriteAllText(aDB & "fax.tif", "")
+        Dim aDbFolder As String = FlShared.UtilElleVia.GetAppPath() & "db/"
+        IO.File.Copy(IO.Path.Combine(TestData.NewAppFolder(), "db", "faxlog.mdb"), aDbFolder & "faxlog.mdb", True)
+        IO.File.WriteAllText(aDbFolder & "fax.tif", "")
         Dim aLog As New FlShared.FaxLogDB
         Dim aDT As DataTable = aLog.GetEmptyDT("fl_infax", "oid")
         aDT.Rows.Add(aDT.NewRow())
-        aDT.Rows(0)("filepath") = aDB & "fax.tif"
+        aDT.Rows(0)("filepath") = aDbFolder & "fax.tif"
         aLog.UpdateDT(aDT)
         Dim aHref As String = Text.RegularExpressions.Regex.Match(UtilWeb.DocHtml(CStr(aLog.GetMaxOID("fl_infax")), "rcv"), "\?([^""]*)").Groups(1).Value
         Dim aContext As HttpContext = NewContext(aHref)

@@ -296,8 +296,7 @@ Partial Public Class SiteTests
 
     <Fact>
     Public Sub SendMsgQueuesAPendingSmsForAKnownUserOnly()
-        Dim aMgr As New UserMgr
-        aMgr.AddLocalUser(New User With {.UserID = "joe", .Password = "secret1", .Email = "joe@example.com"})
+        Call New UserMgr().AddLocalUser(New User With {.UserID = "joe", .Password = "secret1", .Email = "joe@example.com"})
         Call New TestSendMsg().Open("user=joe&password=wrong&to=5550100&text=hi")
         Call New TestSendMsg().Open("user=joe&password=secret1&to=5550100&text=hi")
         Dim aRows As DataRowCollection = New LogMgr().GetSMSOut().Rows
