@@ -23,7 +23,7 @@ Partial Public Class LoginTasks
             If aUserRole = "Normal" Then
                 Response.Redirect("FMSendSMS.aspx", False)
             Else
-                Response.Redirect("MainFrame.2.aspx", False)
+                Response.Redirect("SMSMainFrame.aspx", False)
             End If
 
         Catch ex As Exception

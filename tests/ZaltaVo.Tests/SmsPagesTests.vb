@@ -60,7 +60,7 @@ Partial Public Class SiteTests
     <Fact>
     Public Sub LoginTasksRecordsTheLastLoginAndOpensTheSmsFrameForAnAdmin()
         Dim aMgr As New UserMgr
-        Assert.Equal("/MainFrame.2.aspx", New TestLoginTasks().Open(UserContext(aMgr.GetUser("admin", "admin"))))
+        Assert.Equal("/SMSMainFrame.aspx", New TestLoginTasks().Open(UserContext(aMgr.GetUser("admin", "admin"))))
         Assert.False(IsDBNull(aMgr.GetUsers().Rows(0)("lastlogin")))
     End Sub
 
