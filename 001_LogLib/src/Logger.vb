@@ -41,8 +41,8 @@ Imports System.IO
 
     If (File.Exists(aFile)) Then
       Try
-        Dim fs As New FileStream(aFile, FileMode.Append, FileAccess.Write)
-        Dim sw As New StreamWriter(fs)
+        Using fs As New FileStream(aFile, FileMode.Append, FileAccess.Write)
+        Using sw As New StreamWriter(fs)
 
         ' A Nothing info fails here and is reported to the event log.
         sw.WriteLine(DateTime.Now & " " & InfoLvl & " " & info.ToString)
@@ -50,6 +50,8 @@ Imports System.IO
         ' Closing flushes the buffered line, which would otherwise be lost.
         sw.Close()
         fs.Close()
+        End Using
+        End Using
       Catch d As DirectoryNotFoundException
         WriteEventLog(d.ToString, EventLogEntryType.Error)
       Catch c As FileNotFoundException
@@ -62,13 +64,15 @@ Imports System.IO
         ' Ensures the folder exists before File.Create, which would otherwise throw for a
         ' missing folder. Does nothing if the folder already exists.
         aDirInfo = Directory.CreateDirectory(aDirInfo.FullName)
-        Dim fs As FileStream = File.Create(aFile)
-        Dim sw As New StreamWriter(fs)
+        Using fs As FileStream = File.Create(aFile)
+        Using sw As New StreamWriter(fs)
 
         sw.WriteLine(DateTime.Now & " " & InfoLvl & " " & info.ToString)
 
         sw.Close()
         fs.Close()
+        End Using
+        End Using
       Catch f As FileNotFoundException
         WriteEventLog(f.ToString, EventLogEntryType.Error)
       Catch e As DirectoryNotFoundException
