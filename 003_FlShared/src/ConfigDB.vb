@@ -254,7 +254,7 @@ Public Class ConfigDB
                 For Each aRow In aRows
                     aList &= aRow.Item("username") & " (" & aRow.Item("email") & ") , "
                 Next
-                aList = Left(aList, aList.Length - 2)
+                If aList.Length > 0 Then aList = Left(aList, aList.Length - 2)
                 aNewRow.Item("users") = aList
             Next
         End If
@@ -282,7 +282,7 @@ Public Class ConfigDB
                 For Each aRow In aRows
                     aList &= aRow.Item("username") & " (" & aRow.Item("email") & ") , "
                 Next
-                aList = Left(aList, aList.Length - 2)
+                If aList.Length > 0 Then aList = Left(aList, aList.Length - 2)
                 aNewRow.Item("users") = aList
             Next
         End If
