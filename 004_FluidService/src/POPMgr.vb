@@ -48,10 +48,12 @@ Public Class POPMgr
                     If aEmailList.Count > 0 Then
                         ' Collection indexes start at 1.
                         For i As Integer = 1 To aEmailList.Count
-                            ' ProcessEmail is not wrapped in a Try here; an exception from parsing
-                            ' ends the loop and skips the status update for this and later
-                            ' servers.
-                            ProcessEmail(CStr(aEmailList(i)))
+                            ' An exception from one email is logged and the loop moves on to the next.
+                            Try
+                                ProcessEmail(CStr(aEmailList(i)))
+                            Catch aEx As Exception
+                                UtilServiceMessage.ErrPOPLog("PopMgr:ConnectPOPSvr:" & aEx.Message)
+                            End Try
                         Next
                     End If
 
