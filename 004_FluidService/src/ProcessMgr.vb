@@ -28,7 +28,7 @@ Public Class ProcessMgr
 
         Dim rExpression As String
 
-        rExpression = "\d*" ' accepts (987654321), (987987654321), (987987654321)
+        rExpression = "^(\(?\+?[0-9]*\)?)?[0-9_\- \(\)]*$" ' accepts (987654321), (987987654321), (987987654321)
 
         Dim rgx As New System.Text.RegularExpressions.Regex(rExpression)
 
@@ -69,7 +69,7 @@ Public Class ProcessMgr
         aSMTPCol = oSMTPDomainMgr.GetSMTPDomainList(1)
         Dim aSMTPDomain As SMTPDomain
         For Each aSMTPDomain In aSMTPCol
-            If aSMTPDomain.DomainName = domainname Then
+            If String.Equals(aSMTPDomain.DomainName, domainname, StringComparison.OrdinalIgnoreCase) Then
                 Return True
             End If
         Next
