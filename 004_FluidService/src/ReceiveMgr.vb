@@ -101,7 +101,7 @@ Public Class ReceiveMgr
             Else
                 aRow.Item("Sender") = aFilter.Item("UserEmail")
             End If
-            If Not UtilServiceCommon.IsStringUnicode("") Then
+            If Not UtilServiceCommon.IsStringUnicode(inRow.Item("Message").ToString) Then
                 aRow.Item("Charset") = "ISO-8859"
             Else
                 aRow.Item("Charset") = "UTF"
