@@ -227,9 +227,9 @@ Friend Class TransmissionMgr
         If (aMessage.TransmissionOptionOid = 0) Then
             aMessage.TransmissionOption = aTransmissionOptionMgr.GetTransmissionOption(dr("Sender"))
         Else
-            dt = aTransmissionOptionMgr.GetTransmissionOptionByOid(aMessage.TransmissionOptionOid)
-            If (dt.Rows.Count() > 0) Then
-                aMessage.TransmissionOption = dt.Rows(0)
+            Dim optionDt As DataTable = aTransmissionOptionMgr.GetTransmissionOptionByOid(aMessage.TransmissionOptionOid)
+            If (optionDt.Rows.Count() > 0) Then
+                aMessage.TransmissionOption = optionDt.Rows(0)
             End If
         End If
     End Sub
