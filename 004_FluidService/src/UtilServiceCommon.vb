@@ -150,7 +150,7 @@ Friend Module UtilServiceCommon
     End Function
 
     Public Function isValidPhoneNumber(ByVal phoneNumber As String) As Boolean
-        Dim pattern As String = "\d*"
+        Dim pattern As String = "^\d*$"
         Dim rgx As Regex = New Regex(pattern)
         Dim isvalid As Boolean = False
 
