@@ -285,7 +285,7 @@ Public Class Validation
     End Function
     ''' <summary>
     ''' Points the shared client at the server row for MailSvrOid. Errors are logged and
-    ''' swallowed, so the caller still calls Send with whatever host and port the client already
+    ''' rethrown, so the caller does not call Send with whatever host and port the client already
     ''' holds.
     ''' </summary>
     Private Sub ProcessEmailClient(ByVal emailClient As Net.Mail.SmtpClient, ByVal MailSvrOid As Long)
@@ -301,6 +301,7 @@ Public Class Validation
             End If
         Catch ex As Exception
             UtilServiceMessage.ErrLog("Validation:ProcessEmailClient:" & ex.Message)
+            Throw
         End Try
     End Sub
     Public Sub SendFailureEmail(ByVal aMessage As Message)
@@ -316,7 +317,10 @@ Public Class Validation
             ' credentials.
             If aMailServerInfo.UserID <> "" Then
                 emailClient.Credentials = New System.Net.NetworkCredential(aMailServerInfo.UserID, aMailServerInfo.Password)
+            Else
+                emailClient.Credentials = Nothing
             End If
+            emailClient.EnableSsl = aMailServerInfo.EnableSSL > 0
             emailClient.Send(aMailMessage)
         Catch ex As Exception
             UtilServiceMessage.ErrLog("Validation:SendFailureEmail:" & ex.Message)
