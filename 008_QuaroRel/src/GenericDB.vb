@@ -161,14 +161,15 @@ Public Class GenericDB
     Public Sub ExecSQL(ByVal inSQL As String)
 
         OpenConn()
-
-        aCommand = aDBProviderFactory.CreateCommand()
-        aCommand.CommandText = inSQL
-        aCommand.CommandType = CommandType.Text
-        aCommand.Connection = aConn
-        aCommand.ExecuteNonQuery()
-
-        CloseConn()
+        Try
+            aCommand = aDBProviderFactory.CreateCommand()
+            aCommand.CommandText = inSQL
+            aCommand.CommandType = CommandType.Text
+            aCommand.Connection = aConn
+            aCommand.ExecuteNonQuery()
+        Finally
+            CloseConn()
+        End Try
     End Sub
 
     Public Function GetInSQLPart(ByVal inTableName As String, ByVal inFieldName As String)
@@ -178,7 +179,7 @@ Public Class GenericDB
 
         For Each aRow In aDT.Rows
 
-            aStr = aStr & "'" & aRow(inFieldName) & "',"
+            aStr = aStr & "'" & Replace(aRow(inFieldName) & "", "'", "''") & "',"
 
         Next
 
@@ -362,6 +363,8 @@ Public Class GenericDB
             If ex.Message.Contains("cannot find") Then
                 ExecSQL("CREATE TABLE " & inTable & "(" & inOIDDef & ") ")
                 aResult = inTable & " - table created"
+            Else
+                Throw
             End If
 
         End Try
