@@ -375,6 +375,7 @@ Public Module UtilCommon
                 End If
             End If
             If hasval Then
+                cnd = ""
                 Select Case asearch.Type
                     Case "SQLDate", "AccessDate"
                         ' Value is read as day/month/year text and reordered to month/day/year
@@ -406,7 +407,7 @@ Public Module UtilCommon
                         Else
                             thisDate = asearch.DateValue
                         End If
-                        cond = thisDate.ToString("MM/dd/yyyy HH:mm:ss")
+                        cond = thisDate.ToString("MM/dd/yyyy HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
                         Select Case asearch.Type
                             Case "SQLDateTime" : cond = Quoted(cond)
                             Case "AccessDateTime" : cond = Hexed(cond)
