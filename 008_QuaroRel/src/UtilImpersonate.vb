@@ -36,7 +36,7 @@ Public Class UtilImpersonate
     Private Const LOGON32_LOGON_NETWORK_CLEARTEXT As Integer = 8
     Private Const LOGON32_LOGON_NEW_CREDENTIALS As Integer = 9
 
-    Private Shared ImpersonationContext As WindowsImpersonationContext
+    <ThreadStatic()> Private Shared ImpersonationContext As WindowsImpersonationContext
 
     ''' <summary>
     ''' Returns False and leaves no impersonation if any step fails. A second successful call
