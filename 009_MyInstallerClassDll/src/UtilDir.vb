@@ -67,7 +67,10 @@ Public Module UtilDir
         dSecurity.RemoveAccessRule( _
 New System.Security.AccessControl.FileSystemAccessRule( _
 inAccount, _
-inRights, inControlType))
+inRights, _
+System.Security.AccessControl.InheritanceFlags.ContainerInherit Or System.Security.AccessControl.InheritanceFlags.ObjectInherit, _
+System.Security.AccessControl.PropagationFlags.None, _
+inControlType))
 
         ' Set the new access settings.
         dInfo.SetAccessControl(dSecurity)
