@@ -179,6 +179,8 @@ Public Class FluidMail
     Protected Overrides Sub OnStop()
         smtp_Server.Enabled = False
         smtp_Server.Dispose()
+        pop3_Server.Enabled = False
+        pop3_Server.Dispose()
     End Sub
 
     Protected Sub smtp_ValidateIPAddress(ByVal sender As Object, ByVal e As LumiSoft.Net.ValidateIP_EventArgs)
@@ -235,7 +237,7 @@ Public Class FluidMail
 
     Protected Sub smtp_NewMailEvent(ByVal sender As Object, ByVal e As LumiSoft.Net.SMTP.Server.NewMail_EventArgs)
         Try
-            If aSysConfig.NeedAuth = True And HasAuth = False Then
+            If aSysConfig.NeedAuth = True And e.Session.Authenticated = False Then
                 Throw New Exception("Authentication Fail")
             End If
 
@@ -251,6 +253,7 @@ Public Class FluidMail
             HasAuth = False
         Catch exp As Exception
             aLogMgr.aLogger.Info("smtp_NewMailEvent:Exception:" & exp.Message.ToString(), FluidMailConstants.ERR, FluidMailConstants.LOGNAME)
+            Throw
         End Try
 
     End Sub
@@ -310,7 +313,7 @@ Public Class FluidMail
         emailCollection = aPOPMgr.GetMessageList(e.UserName)
         aLogMgr.aLogger.Info("POP3 GetMessageList:emailCollection.count" & emailCollection.Count, FluidMailConstants.INFO, FluidMailConstants.LOGNAME)
 
-        For Each aPOPMessage In emailCollection
+        For Each aPOPMessage As POPMessage In emailCollection
             e.Messages.AddMessage(CStr(aPOPMessage.Oid), CInt(aPOPMessage.Size))
         Next
 

@@ -90,7 +90,7 @@ Public Class FluidMailTests
     Public Sub WhenAuthenticationIsNeededOnlyMailOfAUserWithItsPasswordIsQueued()
         Dim aPort As Integer = New Service(True).Smtp
 
-        Send(aPort, "1001@sms.test")
+        Assert.Throws(Of SmtpException)(Sub() Send(aPort, "1001@sms.test"))
         Assert.Throws(Of SmtpException)(Sub() Send(aPort, "1002@sms.test", New NetworkCredential("admin", "wrong")))
         Send(aPort, "1003@sms.test", New NetworkCredential("admin", "admin"))
 
