@@ -30,7 +30,7 @@ Public Class LogMgr
         Dim sender As String
         sender = aProcessMgr.ExtractEmailAddresses(aMsg.From)
         aLogger.Info("LogMgr:DumpDB:sender:" & sender, INFO, LOGNAME)
-        If Trim(sender) = "<>" Then
+        If Trim(sender) = "<>" Or Trim(aMsg.From) = "" Or Trim(aMsg.From) = "<>" Then
         Else
             Dim aRecipList As Collection = aProcessMgr.ProcessRecipList(aMsg, aSysConfig)
             aLogger.Info("LogMgr:DumpDB:aRecipList:" & aRecipList.Count, INFO, LOGNAME)
@@ -56,7 +56,10 @@ Public Class LogMgr
                         dr("Remark") = ""
                         dr("Subject") = aMsg.Subject.Trim()
                         dr("Retries") = 0
-                        dr("MimeMessage") = aMsg.GetStream.ReadText()
+                        With aMsg.GetStream
+                            dr("MimeMessage") = .ReadText()
+                            .Close()
+                        End With
                         dr("TransMode") = ""
                         dr("UpdateDate") = Now
                         dt.Rows.Add(dr)
