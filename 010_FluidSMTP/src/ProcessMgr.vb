@@ -104,7 +104,7 @@ Public Class ProcessMgr
         aColl = aSMTPDomainMgr.GetSMTPDomainList(1)
 
         For Each aSMTPDomain In aColl
-            If aSMTPDomain.DomainName = domainname Then
+            If String.Equals(aSMTPDomain.DomainName, domainname, StringComparison.OrdinalIgnoreCase) Then
                 Return True
             End If
         Next
@@ -140,7 +140,7 @@ Public Class ProcessMgr
 
     Public Function ExtractEmailAddresses(ByVal source As String) As String
 
-        Dim mc As MatchCollection = Regex.Matches(source, "<([+a-zA-Z0-9_\-\.]+)@([a-zA-Z0-9_\-\.]+)\.([a-zA-Z]{2,5})>")
+        Dim mc As MatchCollection = Regex.Matches(source, "(?<![^\s,;<])([+a-zA-Z0-9_\-\.]+)@([a-zA-Z0-9_\-\.]+)\.([a-zA-Z]{2,5})(?![^\s,;>])")
         Dim result(mc.Count - 1) As String
         Dim xResult As String = ""
         Dim i As Integer
