@@ -143,7 +143,8 @@ Public Class FluidMail
                         aProcessMgr = New ProcessMgr
                         aReceiveMailDB = New ReceiveMailDB
 
-                        ProcessTimer = New System.Threading.Timer(New System.Threading.TimerCallback(AddressOf ProcessTimer_Tick), Nothing, 0, ProcessTimerDur)
+                        ProcessTimer = New System.Threading.Timer(New System.Threading.TimerCallback(AddressOf ProcessTimer_Tick), Nothing, System.Threading.Timeout.Infinite, ProcessTimerDur)
+                        ProcessTimer.Change(0, ProcessTimerDur)
                         HouseKeepTimer = New System.Threading.Timer(New System.Threading.TimerCallback(AddressOf HouseKeepTimer_Tick), Nothing, 10000, HouseKeepTimerDur)
 
                         aConfigDB.UpdateFaxStatusHander(False)
