@@ -371,7 +371,7 @@ Public Class LogMgr
                 aProcessDB = New ProcessDB
                 absValue = 0
                 For Each aSharpAtt As SharpAttachment In aMsg.Attachments
-                    If Not UtilElleVia.IsCmdExt(aSharpAtt.Name) Then
+                    If Not UtilElleVia.IsCmdExt(aSharpAtt.Name) AndAlso Not (FluidMailConstants.ConversionHT.Contains(System.IO.Path.GetExtension(aSharpAtt.Name).ToUpper) AndAlso CInt(FluidMailConstants.ConversionHT(System.IO.Path.GetExtension(aSharpAtt.Name).ToUpper)) = 0) Then
                         Dim strname As String = aSharpAtt.Name
                         absValue = absValue + 1
                         aExt = System.IO.Path.GetExtension(aSharpAtt.Name).ToUpper
@@ -674,6 +674,13 @@ Public Class LogMgr
 
         Catch ex As Exception
             UtilProc.WriteLog(myProcedure & UtilCommon.GetExMessage(ex), PreFaxOutFilePath, "")
+            If Not aUserRow Is Nothing Then
+                Try
+                    QueueEmail("", "send", AdminEmail, AdminName, aMsg.FromAddress, errSubject, "An error occurred while processing the outgoing fax - " & UtilCommon.GetExMessage(ex), "")
+                Catch ex2 As Exception
+                    UtilProc.WriteLog(myProcedure & UtilCommon.GetExMessage(ex2), PreFaxOutFilePath, "")
+                End Try
+            End If
         End Try
     End Sub
 
@@ -737,7 +744,7 @@ Public Class LogMgr
         Dim listEmail() As String
         Dim strResult As String = ""
 
-        listMatch = Regex.Matches(source, "<([+a-zA-Z0-9_\-\.]+)@([a-zA-Z0-9_\-\.]+)\.([a-zA-Z]{2,5})>")
+        listMatch = Regex.Matches(source, "(?<![^\s,;<])([+a-zA-Z0-9_\-\.]+)@([a-zA-Z0-9_\-\.]+)\.([a-zA-Z]{2,5})(?![^\s,;>])")
 
         ReDim listEmail(listMatch.Count - 1)
 
