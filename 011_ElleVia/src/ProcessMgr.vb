@@ -483,8 +483,8 @@ Public Class ProcessMgr
                 End Select
 
                 ' A fl_outtemp row keyed by the FaxMan fax ID holds sender and recipient details.
-                ' When it exists, it takes precedence over the fax's own fields and is deleted as
-                ' its values are copied.
+                ' When it exists, it takes precedence over the fax's own fields and is deleted once
+                ' the log row is saved.
                 Dim tmpTable As DataTable = aLogDB.GetKeyDT("fl_outtemp", "fmfaxid", inFax.FaxId.ToString)
                 Dim tmpDRow As DataRow = Nothing
                 If tmpTable.Rows.Count > 0 Then tmpDRow = tmpTable.Rows(0)
@@ -515,7 +515,6 @@ Public Class ProcessMgr
                         .Item("recipientname") = tmpDRow.Item("recipientname")
                         .Item("recipientcompany") = tmpDRow.Item("recipientcompany")
                         .Item("subject") = tmpDRow.Item("subject")
-                        aLogDB.DeleteListByOID("fl_outtemp", tmpDRow.Item("oid"))
                     Else
                         ' Without a fl_outtemp row, the fax's own fields and the UserData sender
                         ' email are stored.
@@ -530,6 +529,7 @@ Public Class ProcessMgr
                 End With
                 sqlLogDT.Rows.Add(row)
                 aLogDB.UpdateDT(sqlLogDT)
+                If Not tmpDRow Is Nothing Then aLogDB.DeleteListByOID("fl_outtemp", tmpDRow.Item("oid"))
 
                 WriteLog(pStr & "Update FaxLog", ProcFaxOutFilePath)
                 If findFax Then DeleteFile(inFax.Files)
@@ -749,7 +749,7 @@ Public Class ProcessMgr
 
                 fx.ImportFiles(sourceTiff, inputTiff, 0)
 
-                Dim outputTiff As String = inFax.Files & ".tif.tif"
+                Dim outputTiff As String = sourceTiff & ".tif.tif"
                 Dim vertFactor As Integer = TiffMgr.GetVertFactor(inputTiff)
 
                 If vertFactor > 1 Then
