@@ -13,11 +13,15 @@ Public Class TiffMgr
     Public Shared Function GetTifPages(ByVal inSrcFileName As String) As Integer
         Dim aTifPages As Integer = 0
         Dim aFileStream As New System.IO.FileStream(inSrcFileName, System.IO.FileMode.Open, System.IO.FileAccess.Read)
-        Dim aImage As Image
+        Dim aImage As Image = Nothing
 
-        aImage = Image.FromStream(aFileStream)
-        aTifPages = aImage.GetFrameCount(FrameDimension.Page)
-        aFileStream.Close()
+        Try
+            aImage = Image.FromStream(aFileStream)
+            aTifPages = aImage.GetFrameCount(FrameDimension.Page)
+        Finally
+            If aImage IsNot Nothing Then aImage.Dispose()
+            aFileStream.Close()
+        End Try
 
         Return aTifPages
     End Function
@@ -33,11 +37,18 @@ Public Class TiffMgr
 
         If File.Exists(inSrcFileName) Then
             aFileStream = File.Open(inSrcFileName, FileMode.Open, FileAccess.Read)
-            aImage = CType(Bitmap.FromStream(aFileStream), Bitmap)
-            If aImage.HorizontalResolution / aImage.VerticalResolution > 1.5 Then
-                aVertFactor = 2
-            End If
-            aFileStream.Close()
+            Try
+                aImage = CType(Bitmap.FromStream(aFileStream), Bitmap)
+                Try
+                    If aImage.HorizontalResolution / aImage.VerticalResolution > 1.5 Then
+                        aVertFactor = 2
+                    End If
+                Finally
+                    aImage.Dispose()
+                End Try
+            Finally
+                aFileStream.Close()
+            End Try
         Else
             aVertFactor = -1 'return -1 on error, file not exist
         End If
@@ -54,42 +65,46 @@ Public Class TiffMgr
                                             ByVal destPath As String, _
                                             ByVal group As Integer)
         Dim aTiffStream As FileStream = File.Open(sourcePath, FileMode.Open, FileAccess.Read)
-        Dim srcBitmap As Bitmap = CType(Bitmap.FromStream(aTiffStream), Bitmap)
-        Dim lastPage As Integer = srcBitmap.GetFrameCount(FrameDimension.Page) - 1
-        Dim aCodec As ImageCodecInfo = GetTiffCodec()
-        Dim aEncoderParams As EncoderParameters = GetBWEncoderParams(group)
-        Dim destBitMap As Bitmap = Nothing
+        Dim srcBitmap As Bitmap = Nothing
+        Try
+            srcBitmap = CType(Bitmap.FromStream(aTiffStream), Bitmap)
+            Dim lastPage As Integer = srcBitmap.GetFrameCount(FrameDimension.Page) - 1
+            Dim aCodec As ImageCodecInfo = GetTiffCodec()
+            Dim aEncoderParams As EncoderParameters = GetBWEncoderParams(group)
+            Dim destBitMap As Bitmap = Nothing
 
-        Dim aSrcBitmap As Bitmap
-        For aPageCnt As Integer = 0 To lastPage
-            'Set page to convert:
-            srcBitmap.SelectActiveFrame(FrameDimension.Page, aPageCnt)
-            ' This is the same object as srcBitmap, so every page written is the frame selected
-            ' above.
-            aSrcBitmap = srcBitmap
+            Dim aSrcBitmap As Bitmap
+            For aPageCnt As Integer = 0 To lastPage
+                'Set page to convert:
+                srcBitmap.SelectActiveFrame(FrameDimension.Page, aPageCnt)
+                ' This is the same object as srcBitmap, so every page written is the frame selected
+                ' above.
+                aSrcBitmap = srcBitmap
 
-            'Resave:
-            If aPageCnt = 0 Then
-                destBitMap = aSrcBitmap
-                ' The first page is saved with the MultiFrame flag, which opens the output as a
-                ' multipage file.
-                destBitMap.Save(destPath, aCodec, aEncoderParams)
-            Else
-                ' Later pages switch the flag to FrameDimensionPage so SaveAdd appends a new page.
-                aEncoderParams.Param(0) = New EncoderParameter(Encoder.SaveFlag, CLng(EncoderValue.FrameDimensionPage))
-                destBitMap.SaveAdd(aSrcBitmap, aEncoderParams)
-            End If
+                'Resave:
+                If aPageCnt = 0 Then
+                    destBitMap = aSrcBitmap
+                    ' The first page is saved with the MultiFrame flag, which opens the output as a
+                    ' multipage file.
+                    destBitMap.Save(destPath, aCodec, aEncoderParams)
+                Else
+                    ' Later pages switch the flag to FrameDimensionPage so SaveAdd appends a new page.
+                    aEncoderParams.Param(0) = New EncoderParameter(Encoder.SaveFlag, CLng(EncoderValue.FrameDimensionPage))
+                    destBitMap.SaveAdd(aSrcBitmap, aEncoderParams)
+                End If
 
-            ' Flush after the last page finishes the output file. Without it the file is not
-            ' completed.
-            If aPageCnt = (srcBitmap.GetFrameCount(FrameDimension.Page) - 1) Then
-                aEncoderParams.Param(0) = New EncoderParameter(Encoder.SaveFlag, CLng(EncoderValue.Flush))
-                destBitMap.SaveAdd(aEncoderParams)     ' Close multipage tiff image
-            End If
-        Next
-
-        'Close open stream:
-        aTiffStream.Close()
+                ' Flush after the last page finishes the output file. Without it the file is not
+                ' completed.
+                If aPageCnt = (srcBitmap.GetFrameCount(FrameDimension.Page) - 1) Then
+                    aEncoderParams.Param(0) = New EncoderParameter(Encoder.SaveFlag, CLng(EncoderValue.Flush))
+                    destBitMap.SaveAdd(aEncoderParams)     ' Close multipage tiff image
+                End If
+            Next
+        Finally
+            If srcBitmap IsNot Nothing Then srcBitmap.Dispose()
+            'Close open stream:
+            aTiffStream.Close()
+        End Try
     End Sub
 
     ''' <summary>
@@ -101,56 +116,63 @@ Public Class TiffMgr
                                             ByVal vertFactor As Integer, _
                                             ByVal group As Integer)
         Dim aTiffStream As FileStream = File.Open(sourcePath, FileMode.Open, FileAccess.Read)
-        Dim srcBitmap As Bitmap = CType(Bitmap.FromStream(aTiffStream), Bitmap)
-        Dim lastPage As Integer = srcBitmap.GetFrameCount(FrameDimension.Page) - 1
-        Dim aCodec As ImageCodecInfo = GetTiffCodec()
-        Dim aEncoderParams As EncoderParameters = GetBWEncoderParams(group)
-        Dim resizeRatio As Double = 1
+        Dim srcBitmap As Bitmap = Nothing
         Dim destBitMap As Bitmap = Nothing
+        Try
+            srcBitmap = CType(Bitmap.FromStream(aTiffStream), Bitmap)
+            Dim lastPage As Integer = srcBitmap.GetFrameCount(FrameDimension.Page) - 1
+            Dim aCodec As ImageCodecInfo = GetTiffCodec()
+            Dim aEncoderParams As EncoderParameters = GetBWEncoderParams(group)
+            Dim resizeRatio As Double = 1
 
-        'Process all pages:
-        For aPageCnt As Integer = 0 To lastPage
-            'Set page to convert:
-            srcBitmap.SelectActiveFrame(FrameDimension.Page, aPageCnt)
-            ' Each page is stretched by vertFactor, e.g. 1728x1100 at 204x98 dpi becomes 1728x2200
-            ' at 204x196 dpi.
-            Dim aSrcBitmap As Bitmap = GetRGBPage(srcBitmap, resizeRatio, vertFactor)
+            'Process all pages:
+            For aPageCnt As Integer = 0 To lastPage
+                'Set page to convert:
+                srcBitmap.SelectActiveFrame(FrameDimension.Page, aPageCnt)
+                ' Each page is stretched by vertFactor, e.g. 1728x1100 at 204x98 dpi becomes 1728x2200
+                ' at 204x196 dpi.
+                Dim aSrcBitmap As Bitmap = GetRGBPage(srcBitmap, resizeRatio, vertFactor)
 
-            'Convert to Black White:
-            Dim aSrcBitmapData As BitmapData = aSrcBitmap.LockBits(New Rectangle(0, 0, aSrcBitmap.Width, aSrcBitmap.Height), ImageLockMode.ReadOnly, aSrcBitmap.PixelFormat)
-            Dim aImageSize As Integer = aSrcBitmapData.Stride * aSrcBitmapData.Height
-            ' The bound is the upper index, so the buffer is one byte longer than the copy needs.
-            Dim aSrcBuffer(aImageSize) As Byte
-            Marshal.Copy(aSrcBitmapData.Scan0, aSrcBuffer, 0, aImageSize)
-            ' Unlocked right away because GetBWPage reads only the managed copy and the saved
-            ' Stride.
-            aSrcBitmap.UnlockBits(aSrcBitmapData)
+                'Convert to Black White:
+                Dim aSrcBitmapData As BitmapData = aSrcBitmap.LockBits(New Rectangle(0, 0, aSrcBitmap.Width, aSrcBitmap.Height), ImageLockMode.ReadOnly, aSrcBitmap.PixelFormat)
+                Dim aImageSize As Integer = aSrcBitmapData.Stride * aSrcBitmapData.Height
+                ' The bound is the upper index, so the buffer is one byte longer than the copy needs.
+                Dim aSrcBuffer(aImageSize) As Byte
+                Marshal.Copy(aSrcBitmapData.Scan0, aSrcBuffer, 0, aImageSize)
+                ' Unlocked right away because GetBWPage reads only the managed copy and the saved
+                ' Stride.
+                aSrcBitmap.UnlockBits(aSrcBitmapData)
 
-            Dim aDestBitmap As New Bitmap(aSrcBitmap.Width, aSrcBitmap.Height, PixelFormat.Format1bppIndexed)
-            aDestBitmap.SetResolution(srcBitmap.HorizontalResolution, srcBitmap.VerticalResolution * vertFactor)
-            ' Left locked here because GetBWPage writes the buffer back and unlocks this bitmap.
-            Dim aDestBitmapData As BitmapData = aDestBitmap.LockBits(New Rectangle(0, 0, aDestBitmap.Width, aDestBitmap.Height), ImageLockMode.WriteOnly, PixelFormat.Format1bppIndexed)
-            aImageSize = aDestBitmapData.Stride * aDestBitmapData.Height
-            Dim aDestBuffer(aImageSize) As Byte
-            aDestBitmap = GetBWPage(aSrcBitmap, aSrcBitmapData, aSrcBuffer, aDestBitmap, aDestBitmapData, aDestBuffer, aImageSize)
+                Dim aDestBitmap As New Bitmap(aSrcBitmap.Width, aSrcBitmap.Height, PixelFormat.Format1bppIndexed)
+                aDestBitmap.SetResolution(srcBitmap.HorizontalResolution, srcBitmap.VerticalResolution * vertFactor)
+                ' Left locked here because GetBWPage writes the buffer back and unlocks this bitmap.
+                Dim aDestBitmapData As BitmapData = aDestBitmap.LockBits(New Rectangle(0, 0, aDestBitmap.Width, aDestBitmap.Height), ImageLockMode.WriteOnly, PixelFormat.Format1bppIndexed)
+                aImageSize = aDestBitmapData.Stride * aDestBitmapData.Height
+                Dim aDestBuffer(aImageSize) As Byte
+                aDestBitmap = GetBWPage(aSrcBitmap, aSrcBitmapData, aSrcBuffer, aDestBitmap, aDestBitmapData, aDestBuffer, aImageSize)
+                aSrcBitmap.Dispose()
 
-            'Resave:
-            If aPageCnt = 0 Then
-                destBitMap = aDestBitmap
-                destBitMap.Save(destPath, aCodec, aEncoderParams)
-            Else
-                aEncoderParams.Param(0) = New EncoderParameter(Encoder.SaveFlag, CLng(EncoderValue.FrameDimensionPage))
-                destBitMap.SaveAdd(aDestBitmap, aEncoderParams)
-            End If
+                'Resave:
+                If aPageCnt = 0 Then
+                    destBitMap = aDestBitmap
+                    destBitMap.Save(destPath, aCodec, aEncoderParams)
+                Else
+                    aEncoderParams.Param(0) = New EncoderParameter(Encoder.SaveFlag, CLng(EncoderValue.FrameDimensionPage))
+                    destBitMap.SaveAdd(aDestBitmap, aEncoderParams)
+                    aDestBitmap.Dispose()
+                End If
 
-            If aPageCnt = (srcBitmap.GetFrameCount(FrameDimension.Page) - 1) Then
-                aEncoderParams.Param(0) = New EncoderParameter(Encoder.SaveFlag, CLng(EncoderValue.Flush))
-                destBitMap.SaveAdd(aEncoderParams)     ' Close multipage tiff image
-            End If
-        Next
-
-        'Close open stream:
-        aTiffStream.Close()
+                If aPageCnt = (srcBitmap.GetFrameCount(FrameDimension.Page) - 1) Then
+                    aEncoderParams.Param(0) = New EncoderParameter(Encoder.SaveFlag, CLng(EncoderValue.Flush))
+                    destBitMap.SaveAdd(aEncoderParams)     ' Close multipage tiff image
+                End If
+            Next
+        Finally
+            If destBitMap IsNot Nothing Then destBitMap.Dispose()
+            If srcBitmap IsNot Nothing Then srcBitmap.Dispose()
+            'Close open stream:
+            aTiffStream.Close()
+        End Try
     End Sub
 
     ''' <summary>
