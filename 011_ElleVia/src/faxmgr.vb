@@ -140,6 +140,29 @@ Public Class FaxMgr
                 DialHT.Item("intlprefix") = UtilCommon.FixNull(aRow.Item("intlprefix"))
 
             Else
+                SentHT = New Hashtable
+                SentHT.Item("sentokfiletype") = 0
+                SentHT.Item("sentokfilename") = ""
+                SentHT.Item("sentokfndecoder") = UtilDataTransform.GetFileNameDecoder("")
+                SentHT.Item("sentokdel") = False
+                SentHT.Item("sentokdeltimespan") = TimeSpan.MaxValue
+                SentHT.Item("sentfailfiletype") = 0
+                SentHT.Item("sentfailfilename") = ""
+                SentHT.Item("sentfailfndecoder") = UtilDataTransform.GetFileNameDecoder("")
+                SentHT.Item("sentfaildel") = False
+                SentHT.Item("sentfaildeltimespan") = TimeSpan.MaxValue
+
+                RcvHT = New Hashtable
+                RcvHT.Item("rcvokfiletype") = 0
+                RcvHT.Item("rcvokfilename") = ""
+                RcvHT.Item("rcvokfndecoder") = UtilDataTransform.GetFileNameDecoder("")
+                RcvHT.Item("rcvokdel") = False
+                RcvHT.Item("rcvokdeltimespan") = TimeSpan.MaxValue
+
+                DialHT = New Hashtable
+                DialHT.Item("dialprefix") = ""
+                DialHT.Item("intlremove") = ""
+                DialHT.Item("intlprefix") = ""
                 UtilProc.WriteLog(sStep & "fl_fmserver row not found", InitFilePath, "")
 
             End If
