@@ -20,7 +20,7 @@ Public Class MailMgr
         ' returned as the status. That covers a bad address, a missing attachment file or a
         ' non-numeric port.
         Try
-            Dim aSMTPClient As SmtpClient = GetSMTPClient(inServer, inPort, inUserID, inPassword, inEnableSSL)
+            Using aSMTPClient As SmtpClient = GetSMTPClient(inServer, inPort, inUserID, inPassword, inEnableSSL)
 
             Dim aMail As New MailMessage()
             aMail.From = New MailAddress(inSenderEmail, inSenderName)
@@ -66,6 +66,8 @@ Public Class MailMgr
             aMail.Attachments.Dispose()
 
             Return aStatusMessage
+
+            End Using
 
         Catch ex As Exception
             UtilSvc.LogExFile("Error:MailMgr:FireEmail , ", ex, UtilFluidMonitorAttendant.SMTPOutFilePath)
