@@ -40,7 +40,9 @@ Public Class ScanFolderAtt
     End Sub
 
     Public Sub QueueInput(ByVal inFilePath As String)
-        aQueue.Enqueue(inFilePath)
+        SyncLock aQueue
+            aQueue.Enqueue(inFilePath)
+        End SyncLock
     End Sub
 
     Public Sub ProcessQueue()
@@ -49,7 +51,11 @@ Public Class ScanFolderAtt
             ' A path that FileInfo rejects ends this pass after it has been dequeued. Remaining
             ' paths wait for the next tick.
             Do While aQueue.Count > 0
-                Dim aFileStr As String = aQueue.Dequeue
+                Dim aFileStr As String
+                SyncLock aQueue
+                    If aQueue.Count = 0 Then Exit Do
+                    aFileStr = aQueue.Dequeue
+                End SyncLock
 
                 Dim aNewFile As New System.IO.FileInfo(aFileStr)
                 ProcessFile(aNewFile)
@@ -295,7 +301,7 @@ Public Class ScanFolderAtt
 
                     Catch ex As Exception
                         aErrMsg = UtilCommon.GetExMessage(ex)
-                        aSR.Close()
+                        If aSR IsNot Nothing Then aSR.Close()
                     End Try
 
                     If aErrMsg = "" Then
