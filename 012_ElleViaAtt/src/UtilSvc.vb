@@ -29,7 +29,9 @@ Module UtilSvc
 				EventLog.CreateEventSource(evtsource)
 			End If
 			EventLogVar = New EventLog("Application", ".", SrcName)
-			EventLogVar.WriteEntry(UtilCommon.GetExMessage(ex), EventLogEntryType.Error, 8001)
+			Using EventLogVar
+				EventLogVar.WriteEntry(UtilCommon.GetExMessage(ex), EventLogEntryType.Error, 8001)
+			End Using
 		Catch ex2 As Exception
 		End Try
 	End Sub
