@@ -112,12 +112,13 @@ Public Class AccessDB
     End Sub
     Public Overrides Sub ExecSQL(ByVal strSQL As String)
         OpenConn()
-
-        aCommand = New OleDbCommand(strSQL, aConn)
-        aCommand.ExecuteNonQuery()
-
-
-        CloseConn()
+        Try
+            aCommand = New OleDbCommand(strSQL, aConn)
+            aCommand.ExecuteNonQuery()
+        Finally
+            aCommand.Dispose()
+            CloseConn()
+        End Try
     End Sub
     Public Overrides Function GetInSQLPart(ByVal aTableName As String, ByVal aFieldName As String)
         Dim aStr As String = ""
@@ -125,7 +126,7 @@ Public Class AccessDB
         aDT = GetDTAll(aTableName)
 
         For Each aDR As DataRow In aDT.Rows
-            aStr = aStr & "'" & aDR.Item(aFieldName) & "',"
+            aStr = aStr & "'" & Replace(aDR.Item(aFieldName).ToString, "'", "''") & "',"
         Next
 
         If aStr.Equals("") = False Then
