@@ -27,6 +27,8 @@ Partial Public Class SystemConfiguration
             If Not Page.IsPostBack Then
                 Display()
             End If
+        Catch ex As System.Threading.ThreadAbortException
+            Throw
         Catch ex As Exception
             ' Errors are shown in the Status label rather than on an error page.
             UtilWeb.ShowEx(Status, ex)
@@ -50,6 +52,10 @@ Partial Public Class SystemConfiguration
     Protected Sub SaveConfigBtn_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles SaveConfigBtn.Click
         ' A fresh SysConfig is filled from the form. Any field that PopulateSysConfig does not set
         ' keeps what New SysConfig gives it.
+        Page.Validate()
+        If Not Page.IsValid Then
+            Return
+        End If
         aSysConfig = New SysConfig()
         PopulateSysConfig()
         aSysConfigMgr.UpdateSysConfig(aSysConfig)
