@@ -73,7 +73,7 @@ Public Class ContactGroupDetail
 
                 aRow = aConfigDB.GetRowByOID(aTable, CLng(OID.Value))
 
-                If Not aRow Is Nothing Then
+                If Not aRow Is Nothing AndAlso (CLng(OID.Value) = -1 OrElse CanEditGroup(aRow)) Then
                     OID.Value = CStr(aRow.Item("oid"))
                     GroupName.Text = UtilCommon.FixNull(aRow.Item("fullname"))
                 Else
@@ -91,6 +91,12 @@ Public Class ContactGroupDetail
         End Try
 
     End Sub
+
+    Private Function CanEditGroup(ByVal inRow As DataRow) As Boolean
+        If IsDBNull(inRow.Item("contactglobal")) Then Return False
+        If CBool(inRow.Item("contactglobal")) Then Return CBool(Me.ViewState("GlobalContact"))
+        Return UtilCommon.FixNull(inRow.Item("contactuseroid")) = CStr(aUserRow("oid")) AndAlso UtilCommon.FixNull(inRow.Item("contactusertype")) = CStr(aUserRow("usertype"))
+    End Function
 
     Sub DisplaySelectedContacts()
 
@@ -135,7 +141,7 @@ Public Class ContactGroupDetail
 
             aDT = aConfigDB.GetDTByOID(aTable, OID.Value)
 
-            If aDT.Rows.Count > 0 Then
+            If aDT.Rows.Count > 0 AndAlso (CLng(OID.Value) = -1 OrElse CanEditGroup(aDT.Rows(0))) Then
                 aRow = aDT.Rows(0)
 
                 aRow.BeginEdit()
