@@ -83,8 +83,10 @@ Public Class ContactGroups
                     aRow("groupname") = Trim(GroupName.Text)
                     aRow.EndEdit()
                     aConfigDB.UpdateDT(aDT)
+                    EditStatusPanel.JSProperties("cpClose") = "1"
+                Else
+                    EditStatus.Text = Resources.MainResource.NoDataReturned
                 End If
-                EditStatusPanel.JSProperties("cpClose") = "1"
             Else
                 EditStatus.Text = "Error: Group name already in use"
             End If
