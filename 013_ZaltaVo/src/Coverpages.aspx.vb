@@ -49,6 +49,7 @@ Public Class Coverpages
     Sub DisplayRecord(ByVal inFileName As String)
         Try
             ' A key of "-1" opens a blank form for a new cover page.
+            IsDefault.Checked = False
             If inFileName = "-1" Then
                 OldFileName.Value = ""
                 FileName.Text = ""
@@ -67,6 +68,9 @@ Public Class Coverpages
                 aDT = aConfigDB.GetKeyStrDT(aTable, "filename", inFileName)
                 For Each aRow In aDT.Rows
                     SelectGridView.Selection.SetSelectionByKey(aRow("useroid"), True)
+                    If Not IsDBNull(aRow("isdefault")) AndAlso CBool(aRow("isdefault")) Then
+                        IsDefault.Checked = True
+                    End If
                 Next
             Else
                 EditStatus.Text = Resources.MainResource.NoDataReturned
