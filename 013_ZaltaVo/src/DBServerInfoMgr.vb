@@ -26,8 +26,8 @@ Public Class DBServerInfoMgr
             aServerInfo.Server = FixNull(aRow("server"))
             aServerInfo.UserID = FixNull(aRow("userid"))
             aServerInfo.Password = FixNull(aRow("pwd"))
-            aServerInfo.DBType = CInt(aRow("dbtype"))
-            aServerInfo.AuthType = CInt(aRow("authtype"))
+            aServerInfo.DBType = FixNullIntDefault(aRow("dbtype"))
+            aServerInfo.AuthType = FixNullInteger(aRow("authtype"))
             aServerInfo.BackupDays = FixNullInteger(aRow("backup_days"))
             aServerInfo.LastBackupDate = FixNullDate(aRow("last_backup_dte"))
         End If
