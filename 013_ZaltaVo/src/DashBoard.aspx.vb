@@ -49,6 +49,7 @@ Public Class Dashboard
                 Display()
             End If
         Catch ex As Exception
+            FFStatus.Text = QuaroRel.UtilCommon.GetExMessage(ex)
         End Try
     End Sub
 
@@ -212,6 +213,8 @@ Public Class Dashboard
                 aV = ZaltaVo.Resources.MainResource.Stopped
             Case SCStatus.Stopping
                 aV = ZaltaVo.Resources.MainResource.Stopping
+            Case SCStatus.Starting
+                aV = SCStatus.Starting.ToString()
         End Select
 
         Return aV
