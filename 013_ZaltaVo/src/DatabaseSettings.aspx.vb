@@ -85,6 +85,7 @@ Partial Public Class DatabaseSettings
             aMgr.UpdateServerInfo(aUpdateDBServer)
             ' Display shows the values just saved, without reading them back from the store.
             aDBServer = aUpdateDBServer
+            Session("aDBServer") = aDBServer
 
             Display()
             Status.Text = STATUS_TXT
@@ -247,6 +248,7 @@ Partial Public Class DatabaseSettings
 
     ' Test the DB Connection
     Protected Sub TestBtn_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles TestBtn.Click
+        Try
         aUpdateDBServer = New DBServer()
         PopulateDBServerInfo()
         Dim aDB As AbstractDB
@@ -264,6 +266,9 @@ Partial Public Class DatabaseSettings
         Else
             Status.Text = "Database Connection Unsuccessful: " & aDB.DBStatus
         End If
+        Catch ex As Exception
+            UtilWeb.ShowEx(Status, ex)
+        End Try
     End Sub
 
     Protected Sub WinAuthRadio_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles WinAuthRadio.CheckedChanged
