@@ -48,6 +48,7 @@ Public Class FMInLog
 	End Sub
 
 	Private Sub DataGridView_CustomCallback(ByVal sender As Object, ByVal e As ASPxGridViewCustomCallbackEventArgs) Handles DataGridView.CustomCallback
+		If aUserRow Is Nothing OrElse Not aUserRow("userrole") = "Admin" Then Return
 		Select Case e.Parameters
 			Case "del"
 				aLogDB.DeleteLogs(UtilDevex.GetGridSelectedKeyStr(DataGridView), "rcv")
