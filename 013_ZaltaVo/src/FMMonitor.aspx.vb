@@ -18,6 +18,7 @@ Public Class FMMonitor
     Private aModem As Modem
     Private Const TimeLimit As Integer = 120 'in minutes
     Private Const CurVar As String = "MonitorTime"
+    Private Shared ReadOnly MonitorLock As New Object
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Try
@@ -45,10 +46,15 @@ Public Class FMMonitor
     Sub Display()
         Try
             Dim aStatus As String = Localizer.FaxServiceStatus(UtilElleVia.CheckElleViaSvc)
-            ' An empty status shows the live table. Any other text shows a blank grid and the
+            ' An empty status shows a copy of the live table. Any other text shows a blank grid and the
             ' error.
             If aStatus = "" Then
-                UtilDevex.PopulateGridView(DataGridView, Application("MonitorHT"), "port")
+                Dim aMonitor As DataTable
+                SyncLock MonitorLock
+                    aMonitor = CType(Application("MonitorHT"), DataTable)
+                    If aMonitor IsNot Nothing Then aMonitor = aMonitor.Copy()
+                End SyncLock
+                UtilDevex.PopulateGridView(DataGridView, aMonitor, "port")
             Else
                 UtilDevex.PopulateGridView(DataGridView, aConfigDB.GetBlankMonitor, "port")
                 UtilDevex.ShowEx(DataGridView, MainResource.ErrorColon & aStatus)
@@ -83,6 +89,7 @@ Public Class FMMonitor
         aDT = CType(Application("MonitorHT"), DataTable)
         ' The row is looked up by port, but written back through its "pos" value used as a
         ' position in Rows, so "pos" must match the row's position in the shared table.
+        SyncLock MonitorLock
         aRow = aDT.Rows.Find(aFax.SentPort)
 
         If Not aRow Is Nothing Then
@@ -122,6 +129,7 @@ Public Class FMMonitor
             Application("MonitorHT").Rows(aIndex)("faxno") = aHashTable("faxno")
             Application("MonitorHT").Rows(aIndex)("remoteid") = aHashTable("remoteid")
         End If
+        End SyncLock
     End Sub
 
 End Class
