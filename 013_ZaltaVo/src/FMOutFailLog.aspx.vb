@@ -108,16 +108,18 @@ Partial Public Class FMOutFailLog
                         Dim aFrom As String = UtilCommon.FixNull(aUserRow("email"))
                         Dim aNos As String = Trim(Nos.Text)
                         Dim aLst As List(Of Hashtable) = New List(Of Hashtable)
-                        ' With blank Nos, aLst stays empty, so no mail is sent, yet aSuccess still
-                        ' becomes true and the popup closes.
+                        ' With blank Nos, aLst stays empty, so no mail is sent and the popup stays
+                        ' open.
                         If Not aNos.Equals("") Then
                             Dim aList As Object = Split(aNos, ";")
                             Dim o As Object
                             For Each o In aList
                                 Dim aFaxNo As String = CStr(o)
-                                Dim aNoHT As Hashtable = New Hashtable
-                                aNoHT("faxno") = CStr(aFaxNo)
-                                aLst.Add(aNoHT)
+                                If Not Trim(aFaxNo).Equals("") Then
+                                    Dim aNoHT As Hashtable = New Hashtable
+                                    aNoHT("faxno") = CStr(aFaxNo)
+                                    aLst.Add(aNoHT)
+                                End If
                             Next
                         End If
 
@@ -130,33 +132,42 @@ Partial Public Class FMOutFailLog
                                 If Not UtilCommon.FixNull(aUploadLogRow("filepath")) = "" Then
                                     Dim aMail As MailMessage = New MailMessage
                                     Dim aSMTP As SmtpClient = New SmtpClient
-                                    ' If the file is gone from disk, the mail is still sent, just
-                                    ' without an attachment.
-                                    If System.IO.File.Exists(CStr(aUploadLogRow("filepath"))) = True Then
-                                        aMail.Attachments.Add(New Attachment(CStr(aUploadLogRow("filepath"))))
-                                    End If
-                                    aMail.From = New MailAddress(aFrom)
-                                    ' The gateway address is the fax number as the local part and
-                                    ' the configured SMTP domain, e.g. "faxno@domain".
-                                    aMail.To.Add(aHT("faxno") & "@" & aSMTPDomain)
-                                    aMail.Subject = ""
-                                    aMail.Body = ""
-                                    aSMTP.Host = "localhost"
-                                    ' aRow was reassigned at the fl_sys_config lookup, so the port
-                                    ' comes from the system config row, not from the SMTP domain
-                                    ' row.
-                                    aSMTP.Port = CInt(UtilCommon.FixNull(aRow("smtpport")))
-                                    aSMTP.Send(aMail)
-                                    Dim aAttach As Attachment
-                                    ' Disposing the attachments releases the handle on the file at
-                                    ' filepath.
-                                    For Each aAttach In aMail.Attachments
-                                        aAttach.Dispose()
-                                    Next
+                                    Try
+                                        ' If the file is gone from disk, the mail is still sent, just
+                                        ' without an attachment.
+                                        If System.IO.File.Exists(CStr(aUploadLogRow("filepath"))) = True Then
+                                            aMail.Attachments.Add(New Attachment(CStr(aUploadLogRow("filepath"))))
+                                        End If
+                                        aMail.From = New MailAddress(aFrom)
+                                        ' The gateway address is the fax number as the local part and
+                                        ' the configured SMTP domain, e.g. "faxno@domain".
+                                        aMail.To.Add(aHT("faxno") & "@" & aSMTPDomain)
+                                        aMail.Subject = ""
+                                        aMail.Body = ""
+                                        aSMTP.Host = "localhost"
+                                        ' aRow was reassigned at the fl_sys_config lookup, so the port
+                                        ' comes from the system config row, not from the SMTP domain
+                                        ' row.
+                                        aSMTP.Port = CInt(UtilCommon.FixNull(aRow("smtpport")))
+                                        aSMTP.Send(aMail)
+                                    Finally
+                                        Dim aAttach As Attachment
+                                        ' Disposing the attachments releases the handle on the file at
+                                        ' filepath.
+                                        For Each aAttach In aMail.Attachments
+                                            aAttach.Dispose()
+                                        Next
+                                        aMail.Dispose()
+                                        aSMTP.Dispose()
+                                    End Try
                                 End If
                             Next
                         Next
-                        aSuccess = True
+                        If aLst.Count = 0 Then
+                            EditStatus.Text = "No fax numbers are entered"
+                        Else
+                            aSuccess = True
+                        End If
                     Else
                         EditStatus.Text = Resources.MainResource.FaxServerNotConf
                     End If
