@@ -58,6 +58,7 @@ Partial Public Class FMOutOkLog
     End Sub
 
     Private Sub DataGridView_CustomCallback(ByVal sender As Object, ByVal e As DevExpress.Web.ASPxGridView.ASPxGridViewCustomCallbackEventArgs) Handles DataGridView.CustomCallback
+        If Not aUserRow("userrole") = "Admin" Then Exit Sub
         Select Case e.Parameters
             Case "del"
                 aLogDB.DeleteLogs(DataGridView.GetGridSelectedKeyStr(), "send")
@@ -113,6 +114,7 @@ Partial Public Class FMOutOkLog
                 If Not aNosText.Equals("") Then
                     Dim aNos = Split(aNosText, ";")
                     For Each aNo As String In aNos
+                        If Trim(aNo) = "" Then Continue For
                         Dim hash As New Hashtable
                         hash("faxno") = aNo
                         aNosTab.Add(hash)
@@ -125,9 +127,8 @@ Partial Public Class FMOutOkLog
                 Dim aRowSMTP As DataRow = aConfigDB.GetFirstRow("fl_sys_config")
                 For Each aRow As DataRow In aDT.Rows
                     For Each aNo As Hashtable In aNosTab
-                        If FixNull(aRow("filepath")) <> "" Then
-                            Dim aMail As New MailMessage()
-                            Dim aSmtp As New SmtpClient()
+                        If FixNull(aRow("filepath")) <> "" AndAlso System.IO.File.Exists(CType(aRow("filepath"), String)) Then
+                            Using aMail As New MailMessage(), aSmtp As New SmtpClient()
                             'Attachments
                             If System.IO.File.Exists(CType(aRow("filepath"), String)) Then aMail.Attachments.Add(New Attachment(CType(aRow("filepath"), String)))
                             'Send to
@@ -143,6 +144,7 @@ Partial Public Class FMOutOkLog
                                 aAttach.Dispose()
                             Next
                             aSuccess = True
+                            End Using
                         End If
                     Next
 
