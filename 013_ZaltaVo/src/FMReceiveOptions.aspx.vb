@@ -110,8 +110,10 @@ Partial Public Class FMReceiveOptions
                 aRow.EndEdit()
 
                 aConfigDB.UpdateDT(aDT)
+                Status.Text = Resources.MainResource.DataSaved
+            Else
+                Status.Text = Resources.MainResource.NoDataReturned
             End If
-            Status.Text = Resources.MainResource.DataSaved
         Catch ex As Exception
             UtilDevex.ShowEx(Status, ex, Resources.MainResource.ErrorColon)
         End Try
