@@ -32,7 +32,9 @@ Partial Public Class FMSendFax
                         FromClientFileLink.Text = lFaxFileName
                         FromClientFileLink.NavigateUrl = "ShowDocUpload.aspx?filename=" & Embed.Item("filename")
                         aUserRow = aConfigDB.GetLocalUserFromEmail(aEmail)
-                        Session.Item("User") = aUserRow
+                        ' Only a file that ReceiveUpload named for this address, "<time>~<email>~<name>",
+                        ' binds the session to its user.
+                        If Not Trim(tokens(1)).Equals(aEmail, StringComparison.OrdinalIgnoreCase) Then aUserRow = Nothing
                         If aUserRow Is Nothing Then
                             lResult = Resources.MainResource.InvalidUser
 
@@ -41,6 +43,8 @@ Partial Public Class FMSendFax
                                 lResult = Resources.MainResource.FileNameEmpty
                             ElseIf Not File.Exists(UtilElleVia.GetFileUploadPath & Embed.Item("filename")) Then
                                 lResult = Resources.MainResource.FileNotFound
+                            Else
+                                Session.Item("User") = aUserRow
                             End If
                         End If
                     End If
@@ -66,8 +70,8 @@ Partial Public Class FMSendFax
                 Session.Item("GlobalFaxContacts") = ""
                 DisplaySelectedContacts()
             Else
-                aEmail = Embed.Item("email")
                 aUserRow = Session.Item("User")
+                If aUserRow IsNot Nothing Then aEmail = UtilCommon.FixNull(aUserRow("email"))
             End If
         Catch ex As Exception
             UtilDevex.ShowEx(Me.Status, ex, Resources.MainResource.ErrorColon)
