@@ -121,6 +121,7 @@ Partial Class FMSendSMS
         aMailList = New Generic.List(Of String)
         Dim aToMail As String = ""
         Dim msg As String = ""
+        Try
         aSmtpDomain = inFluidSMSRow("domainname")
         If aSmtpDomain <> "" Then
             If Not inNosStr.Equals("") Then
@@ -157,7 +158,7 @@ Partial Class FMSendSMS
                 aMailMsg.From = New System.Net.Mail.MailAddress(inInfo("sender"))
 
                 For Each amail In aMailList
-                    aMailMsg.To.Add(amail)
+                    aMailMsg.To.Add(New System.Net.Mail.MailAddress(amail))
                 Next
 
                 ' The padding goes on after the content is trimmed, so it is always at the end of
@@ -186,6 +187,10 @@ Partial Class FMSendSMS
         Else
             msg = "The smtp domain is empty."
         End If
+        Finally
+            aMailMsg.Dispose()
+            aSmtpClient.Dispose()
+        End Try
         Return msg
     End Function
     Protected Sub StatusPanel_Callback(ByVal source As Object, ByVal e As DevExpress.Web.ASPxClasses.CallbackEventArgsBase) _
