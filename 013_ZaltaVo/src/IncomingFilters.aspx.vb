@@ -112,7 +112,7 @@ Partial Class IncomingFilters
     Protected Sub ProcessFilterData(ByVal updating As Boolean)
         Dim aHash As New Hashtable
         If updating Then
-            aHash("oid") = CStr(DataGridView.GetCurrentPageRowValues(New String() {"oid"})(DataGridView.EditingRowVisibleIndex))
+            aHash("oid") = CStr(DataGridView.GetRowValues(DataGridView.EditingRowVisibleIndex, "oid"))
         Else
             ' An empty oid marks a new filter; inserts and updates go through the same
             ' UpdateFilter call.
@@ -175,12 +175,12 @@ Partial Class IncomingFilters
                 ' An index of -1 means a new row is being inserted, so the first user in the list
                 ' is preselected.
                 If DataGridView.EditingRowVisibleIndex > -1 Then
-                    nameEdit.Text = CStr(DataGridView.GetCurrentPageRowValues(New String() {"Name"})(DataGridView.EditingRowVisibleIndex))
-                    descEdit.Text = CStr(DataGridView.GetCurrentPageRowValues(New String() {"Description"})(DataGridView.EditingRowVisibleIndex))
-                    filterControl.FilterExpression = CStr(DataGridView.GetCurrentPageRowValues(New String() {"Filter"})(DataGridView.EditingRowVisibleIndex))
+                    nameEdit.Text = CStr(DataGridView.GetRowValues(DataGridView.EditingRowVisibleIndex, "Name"))
+                    descEdit.Text = CStr(DataGridView.GetRowValues(DataGridView.EditingRowVisibleIndex, "Description"))
+                    filterControl.FilterExpression = CStr(DataGridView.GetRowValues(DataGridView.EditingRowVisibleIndex, "Filter"))
                     ' The user is matched by its displayed userid text, not by its oid.
-                    UserCombo.Text = CStr(DataGridView.GetCurrentPageRowValues(New String() {"userid"})(DataGridView.EditingRowVisibleIndex))
-                    Dim sArray As Array = Split(CStr(DataGridView.GetCurrentPageRowValues(New String() {"TransmissionOid"})(DataGridView.EditingRowVisibleIndex)), ",")
+                    UserCombo.Text = CStr(DataGridView.GetRowValues(DataGridView.EditingRowVisibleIndex, "userid"))
+                    Dim sArray As Array = Split(CStr(DataGridView.GetRowValues(DataGridView.EditingRowVisibleIndex, "TransmissionOid")), ",")
                     Dim i As Integer
                     For i = 0 To UBound(sArray)
                         For Each item As ListEditItem In TransLBox.Items
