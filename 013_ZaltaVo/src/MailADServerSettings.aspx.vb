@@ -115,7 +115,7 @@ Partial Class MailADServerSettings
     ' test email server settings
     Protected Sub TestEmailBtn_Click(ByVal sender As Object, ByVal e As EventArgs) Handles TestEmailBtn.Click
         Dim client As New SmtpClient
-        Dim message As MailMessage
+        Dim message As MailMessage = Nothing
 
 
         Try
@@ -146,6 +146,11 @@ Partial Class MailADServerSettings
 
         Catch ex As Exception
             ShowEx(Status, ex)
+        Finally
+            If message IsNot Nothing Then
+                message.Dispose()
+            End If
+            client.Dispose()
         End Try
     End Sub
 
@@ -258,6 +263,7 @@ Partial Class MailADServerSettings
                 If CStr(aMailServerInfo.OID) = ProfileNameDList.SelectedValue Then
                     aMailServerInfoMgr.DeleteServerInfo(aMailServerInfo)
                     Display(MAIL_PROFILE_DELETED)
+                    Exit For
                 End If
             Next
         Catch ex As Exception
