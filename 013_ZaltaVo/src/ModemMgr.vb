@@ -12,6 +12,7 @@ Public Class ModemMgr
 		Try
 			setconnstr(UtilConstants.ConfigDBConnStr)
 		Catch ex As Exception
+			Throw
 		End Try
 	End Sub
 	
@@ -97,7 +98,7 @@ Public Class ModemMgr
 	''' Returns the first row with an oid above the given one, or EmptyModem once none remain.
 	''' </summary>
 	Function GetNextModem(ByVal oid As Integer) As ModemProfile
-		dt = GetDT("SELECT * FROM fl_modem_setting WHERE oid > " & oid)
+		dt = GetDT("SELECT * FROM fl_modem_setting WHERE oid > " & oid & " order by oid")
 		If dt.Rows.Count > 0 Then
 			dr = dt.Rows(0)
 			aModem = New ModemProfile
@@ -176,7 +177,7 @@ Public Class ModemMgr
 		dr("MessageMemory") = aModem.MessageMemory
 		dr("FlowControl") = aModem.FlowControl
 		dr("ConnectStartUp") = aModem.ConnectStartUp
-		dr("ModemStatus") = aModem.ModemStatus
+		dr("ModemStatus") = If(aModem.ModemStatus = FixModemNull(""), "", aModem.ModemStatus)
 		dr("ModemPriority") = aModem.ModemPriority
 	End Sub
 
