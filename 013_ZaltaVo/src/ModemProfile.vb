@@ -4,7 +4,7 @@ Imports Microsoft.VisualBasic
 Imports System.Web
 
 ''' <summary>
-''' Serial settings for one modem. The DataBits, Parity, StopBits and FlowControl setters fall back
+''' Serial settings for one modem. The BaudRate, DataBits, Parity, StopBits and FlowControl setters fall back
 ''' to the defaults below for any value outside their lists instead of throwing.
 ''' </summary>
 Public Class ModemProfile
@@ -98,8 +98,6 @@ Public Class ModemProfile
                 Case Else
                     Me.aBaudRate = DEF_BAUDRATE
             End Select
-
-            Me.aBaudRate = Value
 
         End Set
 
