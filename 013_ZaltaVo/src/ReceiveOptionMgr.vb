@@ -26,6 +26,7 @@ Public Class ReceiveOptionMgr
             Me.SetConnStr(UtilConstants.ConfigDBConnStr)
         Catch ex As Exception
             'Exception Handling
+            Throw
         End Try
     End Sub
 
