@@ -108,9 +108,12 @@ Public Class SQLDB
 
     Public Overrides Sub ExecSQL(ByVal strSQL As String)
         OpenConn()
-        aCommand = New SqlCommand(strSQL, aConn)
-        aCommand.ExecuteNonQuery()
-        CloseConn()
+        Try
+            aCommand = New SqlCommand(strSQL, aConn)
+            aCommand.ExecuteNonQuery()
+        Finally
+            CloseConn()
+        End Try
     End Sub
 
     Public Overrides Function GetInSQLPart(ByVal aTableName As String, ByVal aFieldName As String) As Object
@@ -119,7 +122,7 @@ Public Class SQLDB
 
         aDT = GetDTAll(aTableName)
         For Each aDR In aDT.Rows
-            aStr = aStr & "'" & aDR(aFieldName) & "',"
+            aStr = aStr & "'" & aDR(aFieldName).ToString().Replace("'", "''") & "',"
         Next
         If Not aStr.Equals("") Then
             aStr = Left(aStr, aStr.Length - 1)
