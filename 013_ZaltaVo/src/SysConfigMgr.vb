@@ -71,6 +71,7 @@ Public Class SysConfigMgr : Inherits AccessDB
             aDT.Rows.Add(aRow)
             UpdateDT(aDT)
         End If
+        Return True
     End Function
 
 End Class
