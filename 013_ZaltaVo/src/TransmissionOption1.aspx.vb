@@ -261,9 +261,13 @@ Public Class TransmissionOption1
         aTransmissionOption("SendEmail") = SendEmailCBox.Checked()
         aTransmissionOption("SendEmailMSvrOid") = UtilCommon.FixSelectedInteger(SendEmailMSvrDList.SelectedValue)
         aTransmissionOption("RouteUserChk") = RouteUserCBox.Checked()
-        ' Built from the current contents of the routing list box. Confirming the routing popup
-        ' does not save anything by itself.
-        aTransmissionOption("RouteUser") = GetUsersListStr()
+        ' Built from the routing list box when it was loaded for this group; otherwise the stored
+        ' routing users are kept. Confirming the routing popup does not save anything by itself.
+        If ASPxHiddenField1.Contains("RouteUserGroup") AndAlso CStr(ASPxHiddenField1.Get("RouteUserGroup")) = CStr(aTransmissionOption("oid")) Then
+            aTransmissionOption("RouteUser") = GetUsersListStr()
+        Else
+            aTransmissionOption("RouteUser") = UtilCommon.FixNull(aTransmissionMgr.GetTransmissionOptionByOid(CStr(aTransmissionOption("oid"))).Rows(0)("RouteUser"))
+        End If
         aTransmissionOption("RouteUserMSvrOid") = UtilCommon.FixSelectedInteger(RouteUserMSvrDList.SelectedValue)
         aTransmissionOption("SuccessTransReport") = SuccessTransReportCBox.Checked()
         aTransmissionOption("SuccessTransReportMSvrOid") = UtilCommon.FixSelectedInteger(SuccessTransReportMSvrDList.SelectedValue)
@@ -375,14 +379,18 @@ Public Class TransmissionOption1
     End Sub
 
     Protected Sub UpdateGroupOptionsBtn_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles UpdateGroupOptionsBtn.Click
-        aTransmissionOption = New Hashtable
-        ' The group name comes from the combo text, so the name can only be changed through the
-        ' name popup.
-        aTransmissionOption("oid") = TransmissionGrpNameList.SelectedItem.Value
-        aTransmissionOption("TransmissionGpName") = TransmissionGrpNameList.SelectedItem.Text
-        PopulateTransmissionOption()
-        aTransmissionMgr.UpdateTransmissionOption(aTransmissionOption)
-        DisplayRecords(GROUP_UPDATE_MSG)
+        Try
+            aTransmissionOption = New Hashtable
+            ' The group name comes from the combo text, so the name can only be changed through the
+            ' name popup.
+            aTransmissionOption("oid") = TransmissionGrpNameList.SelectedItem.Value
+            aTransmissionOption("TransmissionGpName") = TransmissionGrpNameList.SelectedItem.Text
+            PopulateTransmissionOption()
+            aTransmissionMgr.UpdateTransmissionOption(aTransmissionOption)
+            DisplayRecords(GROUP_UPDATE_MSG)
+        Catch ex As Exception
+            UtilWeb.ShowEx(Status, ex)
+        End Try
 
 
     End Sub
@@ -475,8 +483,8 @@ Public Class TransmissionOption1
         Try
             InsertWordData(e)
             ' The row has already been written through aWordMgr, so the grid's own insert is
-            ' cancelled and its edit form closed. InsertWordData catches its own errors, so this
-            ' runs even when the add failed.
+            ' cancelled and its edit form closed. InsertWordData passes its errors on, so this
+            ' runs only when the add succeeded.
             e.Cancel = True
 
             DataGridView.CancelEdit()
@@ -484,6 +492,7 @@ Public Class TransmissionOption1
 
         Catch ex As Exception
             UtilWeb.ShowEx(Status, ex)
+            Throw
         End Try
     End Sub
 
@@ -500,6 +509,7 @@ Public Class TransmissionOption1
 
         Catch ex As Exception
             UtilWeb.ShowEx(Status, ex)
+            Throw
         End Try
     End Sub
 
@@ -514,6 +524,7 @@ Public Class TransmissionOption1
             UtilDevex.PopulateGridView(DataGridView, aWordMgr.GetWordListDT(CLng(TransmissionGrpNameList.SelectedItem.Value), CInt(TagsCombo2.SelectedItem.Value)), "oid")
         Catch ex As Exception
             UtilWeb.ShowEx(Status, ex)
+            Throw
         End Try
     End Sub
 
@@ -532,6 +543,7 @@ Public Class TransmissionOption1
 
         Catch ex As Exception
             UtilWeb.ShowEx(Status, ex)
+            Throw
         End Try
     End Sub
 
@@ -547,6 +559,8 @@ Public Class TransmissionOption1
         aDT = aTransmissionMgr.GetTransmissionOptionByOid(TransmissionGrpNameList.SelectedItem.Value.ToString)
         If aDT.Rows.Count > 0 Then
             aRow = aDT.Rows(0)
+            ASPxHiddenField1.Remove("RouteUserGroup")
+            ASPxHiddenField1.Add("RouteUserGroup", TransmissionGrpNameList.SelectedItem.Value.ToString)
             routeUser = UtilCommon.FixNull(aRow("RouteUser"))
             If routeUser = "" Then
                 'populate all users from tblFMUsers

@@ -258,6 +258,7 @@ Namespace DevExpress.Web.ASPxGridView
         Friend ReadOnly SelectedKeys As New List(Of String)
         Private aEditIndex As Integer = -1
         Private aNewRow As Boolean
+        Private aEditError As String = ""
         Private aEditors As New Dictionary(Of String, WebControl)
         Private aEditForm As Control
         Private aLastEditForm As Control
@@ -433,6 +434,11 @@ Namespace DevExpress.Web.ASPxGridView
 
         ''' <summary>The edit form template, or an editor per data column, with Update and Cancel.</summary>
         Private Sub AddEditRow(ByVal inTable As Table, ByVal inCols As List(Of GridViewColumn), ByVal inIndex As Integer)
+            If aEditError <> "" Then
+                Dim aErrorRow As New TableRow
+                aErrorRow.Cells.Add(New TableCell With {.ColumnSpan = inCols.Count, .Text = HttpUtility.HtmlEncode(aEditError)})
+                inTable.Rows.Add(aErrorRow)
+            End If
             Dim aRow As New TableRow
             inTable.Rows.Add(aRow)
             If Templates.EditForm IsNot Nothing Then
@@ -537,12 +543,17 @@ Namespace DevExpress.Web.ASPxGridView
                     For Each p In aEditors
                         aNew(p.Key) = If(TypeOf p.Value Is ASPxComboBox, CType(p.Value, ASPxComboBox).Value, CType(p.Value, TextBox).Text)
                     Next
-                    If aNewRow Then
-                        RaiseEvent RowInserting(Me, New ASPxDataInsertingEventArgs(aNew))
-                    Else
-                        Dim aKeys As New OrderedDictionary From {{KeyFieldName, GetRowValues(aEditIndex, KeyFieldName)}}
-                        RaiseEvent RowUpdating(Me, New ASPxDataUpdatingEventArgs(aKeys, GetValues(aEditIndex), aNew))
-                    End If
+                    ' As in DevExpress, an error from the handler keeps the edit form open and shows its text.
+                    Try
+                        If aNewRow Then
+                            RaiseEvent RowInserting(Me, New ASPxDataInsertingEventArgs(aNew))
+                        Else
+                            Dim aKeys As New OrderedDictionary From {{KeyFieldName, GetRowValues(aEditIndex, KeyFieldName)}}
+                            RaiseEvent RowUpdating(Me, New ASPxDataUpdatingEventArgs(aKeys, GetValues(aEditIndex), aNew))
+                        End If
+                    Catch ex As Exception
+                        aEditError = ex.Message
+                    End Try
                 Case Else
                     RaiseEvent CustomCallback(Me, New ASPxGridViewCustomCallbackEventArgs(eventArgument))
             End Select

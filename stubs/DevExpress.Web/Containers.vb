@@ -121,6 +121,10 @@ Namespace DevExpress.Web.ASPxHiddenField
             aValues.Remove(key)
         End Sub
 
+        Public Function Contains(ByVal key As String) As Boolean
+            Return aValues.ContainsKey(key)
+        End Function
+
         Protected Overrides Function SaveViewState() As Object
             Return New Pair(MyBase.SaveViewState(), aValues)
         End Function
