@@ -21,6 +21,7 @@ Public Class TransmissionOptionMgr
     Try
       SetConnStr(UtilConstants.ConfigDBConnStr)
     Catch ex As Exception
+      Throw
     End Try
   End Sub
 
@@ -147,6 +148,7 @@ Public Class TransmissionOptionMgr
     aRow("SendEmailMSvrOid") = oldRow("SendEmailMSvrOid")
     aRow("RouteUserChk") = oldRow("RouteUserChk")
     aRow("RouteUser") = oldRow("RouteUser")
+    aRow("RouteUserMSvrOid") = oldRow("RouteUserMSvrOid")
     aRow("SuccessTransReport") = oldRow("SuccessTransReport")
     aRow("SuccessTransReportMSvrOid") = oldRow("SuccessTransReportMSvrOid")
     aRow("ReplaceWordsChk") = oldRow("ReplaceWordsChk")
