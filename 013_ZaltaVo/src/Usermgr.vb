@@ -96,7 +96,7 @@ Public Class UserMgr
                 aUser = Nothing
             End If
         Catch ex As Exception
-            aUser = Nothing
+            Throw
         End Try
         Return aUser
     End Function
@@ -200,8 +200,8 @@ Public Class UserMgr
 
     Public Function GetAllUsers() As DataTable
         Dim aSQL As String = "SELECT fl_user.*, fl_transmission_option.TransmissionGpName " & _
-                             "FROM fl_transmission_option, fl_user " & _
-                             "WHERE fl_transmission_option.oid = fl_user.transmissionOid"
+                             "FROM fl_user LEFT JOIN fl_transmission_option " & _
+                             "ON fl_transmission_option.oid = fl_user.transmissionOid"
 
         aDT = GetDT(aSQL)
         Return aDT
