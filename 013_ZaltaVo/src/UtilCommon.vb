@@ -18,7 +18,7 @@ Public Module UtilCommon
     Sub RunCommand(ByVal aCmdCollection As Collection)
         'this function runs a command
         Dim StrOutput As String, i As Integer
-        Dim aProcess As Process
+        Dim aProcess As Process = Nothing
         Dim aStreamWriter As IO.StreamWriter
 
         Try
@@ -33,6 +33,8 @@ Public Module UtilCommon
                 .StartInfo.RedirectStandardError = True
                 .StartInfo.WorkingDirectory = App_Path()
                 .Start()
+                .BeginOutputReadLine()
+                .BeginErrorReadLine()
             End With
 
             aStreamWriter = aProcess.StandardInput
@@ -51,6 +53,8 @@ Public Module UtilCommon
             aStreamWriter.Flush()
         Catch aException As Exception
             Console.Write(aException.Message)
+        Finally
+            If aProcess IsNot Nothing Then aProcess.Dispose()
         End Try
     End Sub
 
@@ -83,7 +87,7 @@ Public Module UtilCommon
 
     Public Function FixSelectedInteger(ByVal dbvalue) As Integer
         'this function converts the value for a combobox
-        If dbvalue Is DBNull.Value Or dbvalue = "" Then
+        If dbvalue Is DBNull.Value OrElse dbvalue = "" Then
             Return -1
         Else
             Return CInt(dbvalue)
@@ -248,7 +252,7 @@ Public Module UtilCommon
                         If aSrch.Type = TypeSQLDate Then
                             aDate = Quoted(aDate)
                         Else
-                            aDate = Hexed(aDate)
+                            aDate = Hexed(Replace(aDate, "#", ""))
                         End If
                         Select Case aSrch.Opr
                             Case OprDateStart
@@ -336,7 +340,7 @@ Public Module UtilCommon
 
     Function ValidateDomain(ByVal source As String) As Boolean
         'this function validates whether the domain is of valid format
-        Dim partern As String = "([a-zA-Z0-9_\-\.]+)\.([a-zA-Z]{2,5})"
+        Dim partern As String = "^([a-zA-Z0-9_\-\.]+)\.([a-zA-Z]{2,})$"
         Dim Match As MatchCollection = Regex.Matches(source, partern)
 
         If Match.Count > 0 Then
