@@ -14,11 +14,12 @@ Public Class WordMgr
     Private aTableName As String = "fl_word"
 
     Public Sub New()
-        ' Any error from SetConnStr is discarded here, so a bad setting shows up only at the first
-        ' query.
+        ' SetConnStr only stores the string, so a bad setting shows up at the first query; any
+        ' error raised here is passed on.
         Try
             Me.SetConnStr(UtilConstants.ConfigDBConnStr)
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
