@@ -104,7 +104,7 @@ Public Class POPMgr
 
 		' "<>" is the empty return path used by bounces and delivery reports, so such notices are
 		' never queued.
-		If Trim(aSenderStr) = "<>" Then
+		If Trim(aSenderStr) = "<>" Or Trim(aMsg.From) = "" Or Trim(aMsg.From) = "<>" Then
 			Exit Sub
 		End If
 
@@ -134,7 +134,10 @@ Public Class POPMgr
                     dr("Subject") = aMsg.Subject.Trim
                     dr("Retries") = 0
 
-					dr("MimeMessage") = aMsg.GetStream.ReadText
+					With aMsg.GetStream
+						dr("MimeMessage") = .ReadText
+						.Close()
+					End With
 					dr("TransMode") = ""
 
 					dr("UpdateDate") = Now

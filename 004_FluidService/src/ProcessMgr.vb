@@ -95,7 +95,7 @@ Public Class ProcessMgr
     Public Function ExtractEmailAddresses(ByVal source As String) As String
         Dim retVal As String = ""
 
-        Const pattern As String = "<([+a-zA-Z0-9_\-\.]+)@([a-zA-Z0-9_\-\.]+)\.([a-zA-Z]{2,5})>"
+        Const pattern As String = "(?<![^\s,;<])([+a-zA-Z0-9_\-\.]+)@([a-zA-Z0-9_\-\.]+)\.([a-zA-Z]{2,5})(?![^\s,;>])"
 
         Dim ArrEmailAdd As System.Text.RegularExpressions.MatchCollection = System.Text.RegularExpressions.Regex.Matches(source, pattern)
         Dim i As Integer
