@@ -159,7 +159,7 @@ Friend Module UtilServiceCommon
     End Function
 
     ''' <summary>
-    ''' Reloads the domain list on every call and compares exactly, case included.
+    ''' Reloads the domain list on every call and compares without regard to case.
     ''' </summary>
     Public Function IsSMSDomain(ByVal domainname As String) As Boolean
         Dim change As SMTPDomain
@@ -168,7 +168,7 @@ Friend Module UtilServiceCommon
 
         DomainNameCollection = aSMTPDomainMgr.GetSMTPDomainList(1)
         For Each change In DomainNameCollection
-            If (change.DomainName = domainname) Then
+            If String.Equals(change.DomainName, domainname, StringComparison.OrdinalIgnoreCase) Then
                 Return True
             End If
         Next
