@@ -224,6 +224,7 @@ Public Class FluidMail
 
         Catch ex As Exception
             ErrLog("FluidMail:smtp_NewMailEvent:Exception:" & ex.Message.ToString)
+            Throw
         End Try
     End Sub
 

@@ -128,7 +128,7 @@ Public Class ElleViaTests
     Public Sub WithNeedAuthOnlyMailOfALoggedInUserIsTaken()
         SetRow(Config, "fl_sys_config", "NeedAuth", True)
         Start()
-        Smtp.Send(Mail("alice@example.org", "5551000@fax.example.org", Document("quote.tif")))
+        Assert.Throws(Of SmtpException)(Sub() Smtp.Send(Mail("alice@example.org", "5551000@fax.example.org", Document("quote.tif"))))
         Assert.Empty(Rows(New ReceiveMailDB, "fl_receivemail"))
 
         Smtp.Send(Mail("alice@example.org", "5551000@fax.example.org", Document("quote.tif")), "admin")
