@@ -129,19 +129,17 @@ Partial Public Class FMOutFailLog
                         Dim aUploadLogRow As DataRow
                         For Each aUploadLogRow In aUploadLogDT.Rows
                             For Each aHT As Hashtable In aLst
-                                If Not UtilCommon.FixNull(aUploadLogRow("filepath")) = "" Then
+                                If Not UtilCommon.FixNull(aUploadLogRow("filepath")) = "" AndAlso System.IO.File.Exists(CStr(aUploadLogRow("filepath"))) Then
                                     Dim aMail As MailMessage = New MailMessage
                                     Dim aSMTP As SmtpClient = New SmtpClient
                                     Try
-                                        ' If the file is gone from disk, the mail is still sent, just
-                                        ' without an attachment.
                                         If System.IO.File.Exists(CStr(aUploadLogRow("filepath"))) = True Then
                                             aMail.Attachments.Add(New Attachment(CStr(aUploadLogRow("filepath"))))
                                         End If
                                         aMail.From = New MailAddress(aFrom)
                                         ' The gateway address is the fax number as the local part and
                                         ' the configured SMTP domain, e.g. "faxno@domain".
-                                        aMail.To.Add(aHT("faxno") & "@" & aSMTPDomain)
+                                        aMail.To.Add(New MailAddress(aHT("faxno") & "@" & aSMTPDomain))
                                         aMail.Subject = ""
                                         aMail.Body = ""
                                         aSMTP.Host = "localhost"
@@ -150,6 +148,7 @@ Partial Public Class FMOutFailLog
                                         ' row.
                                         aSMTP.Port = CInt(UtilCommon.FixNull(aRow("smtpport")))
                                         aSMTP.Send(aMail)
+                                        aSuccess = True
                                     Finally
                                         Dim aAttach As Attachment
                                         ' Disposing the attachments releases the handle on the file at
@@ -165,8 +164,6 @@ Partial Public Class FMOutFailLog
                         Next
                         If aLst.Count = 0 Then
                             EditStatus.Text = "No fax numbers are entered"
-                        Else
-                            aSuccess = True
                         End If
                     Else
                         EditStatus.Text = Resources.MainResource.FaxServerNotConf

@@ -133,7 +133,7 @@ Partial Public Class FMOutOkLog
                             If System.IO.File.Exists(CType(aRow("filepath"), String)) Then aMail.Attachments.Add(New Attachment(CType(aRow("filepath"), String)))
                             'Send to
                             aMail.From = New MailAddress(aEmailFrom)
-                            aMail.To.Add(aNo("faxno") & "@" & aDomain)
+                            aMail.To.Add(New MailAddress(aNo("faxno") & "@" & aDomain))
                             aMail.Subject = ""
                             aMail.Body = ""
 
