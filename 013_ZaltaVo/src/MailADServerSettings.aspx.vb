@@ -203,7 +203,7 @@ Partial Class MailADServerSettings
         aMailServerInfoList = Session("aMailServerInfoList")
 
         For Each aMailServerInfo In aMailServerInfoList
-            If aMailServerInfo.ProfileName.ToUpper = ProfileNameText.Text.ToUpper Then
+            If aMailServerInfo.ProfileName.ToUpper = Trim(ProfileNameText.Text).ToUpper Then
                 Status.Text = ERR_SAME_PNAME
                 Return True
             End If

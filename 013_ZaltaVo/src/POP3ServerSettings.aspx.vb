@@ -212,6 +212,7 @@ Public Class POP3ServerSettings
                     If CType(aMailServerInfo.OID, String) = ProfileNameDList.SelectedValue Then
                         aMailServerInfoMgr.DeleteServerInfo(aMailServerInfo)
                         Display(MAIL_PROFILE_DELETED)
+                        Exit For
                     End If
                 End If
             Next
