@@ -199,9 +199,10 @@ Public Class DocConversion
                 aRow.EndEdit()
 
                 aConfigDB.UpdateDT(aDT)
+                Status.Text = Resources.MainResource.DataSaved
+            Else
+                Status.Text = Resources.MainResource.NoDataReturned
             End If
-
-            Status.Text = Resources.MainResource.DataSaved
 
         Catch ex As Exception
             UtilDevex.ShowEx(Status, ex, Resources.MainResource.ErrorColon)

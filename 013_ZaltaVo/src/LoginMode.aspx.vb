@@ -78,6 +78,7 @@ Partial Public Class LoginMode
     End Sub
 
     Sub SaveRecord()
+        Dim aSaved As Boolean = False
         Try
 
             aDT = aConfigDB.GetDTByOID(aTable, OID.Value)
@@ -87,6 +88,7 @@ Partial Public Class LoginMode
                 aRow("enableldap") = SetDBBoolean(EnableLDAP.Checked)
                 aRow.EndEdit()
                 aConfigDB.UpdateDT(aDT)
+                aSaved = True
             End If
 
             aDT = aConfigDB.GetDTByOID(aLDAPTable, LDAPOID.Value)
@@ -104,10 +106,11 @@ Partial Public Class LoginMode
                 End If
                 aRow.EndEdit()
                 aConfigDB.UpdateDT(aDT)
+                aSaved = True
             End If
 
-            ' Shown whenever no exception occurred, even if neither table had a matching row.
-            Status.Text = Resources.MainResource.DataSaved
+            ' Shown once either table had a matching row to save.
+            Status.Text = If(aSaved, Resources.MainResource.DataSaved, Resources.MainResource.NoDataReturned)
         Catch ex As Exception
             FlWeb.UtilDevex.ShowEx(Status, ex, Resources.MainResource.ErrorColon)
         End Try
