@@ -12,7 +12,7 @@ Public Module UtilCommon
     'variables
 
     'global user variables
-    Public aSessionUser As User
+    <ThreadStatic()> Public aSessionUser As User
     Public aUser As User
 
     Sub RunCommand(ByVal aCmdCollection As Collection)
@@ -246,6 +246,7 @@ Public Module UtilCommon
                 aEnterValueBln = True
             End If
             If aEnterValueBln Then
+                aStr = ""
                 Select Case aSrch.Type
                     Case TypeSQLDate, TypeAccessDate
                         aDate = ReturnAmericanDteFormat(aSrch.Value)
