@@ -371,17 +371,20 @@ Public Class FaxLogDB
             aMsg.Attachments.Add(New System.Net.Mail.Attachment(WriteCmdStream(lFaxRecipList, inSetting), "cmd.ffd"))
 
 
-            aSmtp.Send(aMsg)
+            Try
+                aSmtp.Send(aMsg)
+            Finally
+                For Each tCurrentAttachment In aMsg.Attachments
+                    tCurrentAttachment.Dispose()
+                Next
 
-            For Each tCurrentAttachment In aMsg.Attachments
-                tCurrentAttachment.Dispose()
-            Next
+                aMsg.Dispose()
 
-            aMsg.Dispose()
-
-            For Each tCurrentAttachment In inAttList
-                tCurrentAttachment.Dispose()
-            Next
+                For Each tCurrentAttachment In inAttList
+                    tCurrentAttachment.Dispose()
+                Next
+                aSmtp.Dispose()
+            End Try
 
             Return 0 'always successful
         Else
