@@ -154,21 +154,24 @@ Public Module UtilProc
     ''' <summary>Runs each line of the collection in one command shell.</summary>
     Public Sub RunCommand(ByVal inCmds As Collection)
         Try
-            Dim aProcess As New Process
-            With aProcess.StartInfo
-                .FileName = "cmd.exe"
-                .UseShellExecute = False
-                .CreateNoWindow = True
-                .RedirectStandardInput = True
-                .RedirectStandardOutput = True
-                .RedirectStandardError = True
-            End With
-            aProcess.Start()
-            For i As Integer = 1 To inCmds.Count
-                aProcess.StandardInput.WriteLine(inCmds(i))
-            Next
-            aProcess.StandardInput.WriteLine("exit")
-            aProcess.WaitForExit()
+            Using aProcess As New Process
+                With aProcess.StartInfo
+                    .FileName = "cmd.exe"
+                    .UseShellExecute = False
+                    .CreateNoWindow = True
+                    .RedirectStandardInput = True
+                    .RedirectStandardOutput = True
+                    .RedirectStandardError = True
+                End With
+                aProcess.Start()
+                aProcess.BeginOutputReadLine()
+                aProcess.BeginErrorReadLine()
+                For i As Integer = 1 To inCmds.Count
+                    aProcess.StandardInput.WriteLine(inCmds(i))
+                Next
+                aProcess.StandardInput.WriteLine("exit")
+                aProcess.WaitForExit()
+            End Using
         Catch ex As Exception
             Console.WriteLine(ex.Message)
         End Try
