@@ -52,7 +52,7 @@ Public Class ProcessMgr
                 ' The duplicate check matches on image file name plus log day. An entry already
                 ' recorded gets no new row, conversion or email, but it still reaches fx.DeleteFax
                 ' below. Two faxes with the same file name on the same day count as one.
-                sqlLogDT = aLogDB.GetDT("SELECT faxid FROM fl_infax WHERE syncnote = " & Quoted(syncNote) & " AND logdate=" & Hexed(Format(inFax.SentDateTime.ToString("MM/dd/yyyy"), "")))
+                sqlLogDT = aLogDB.GetDT("SELECT faxid FROM fl_infax WHERE syncnote = " & Quoted(syncNote) & " AND logdate=" & Hexed(Format(inFax.SentDateTime.ToString("MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture), "")))
                 If sqlLogDT.Rows.Count = 0 Then
                     WriteLog(pStr & "Generating FaxID", ProcFaxInFilePath)
                     Dim faxID As String = aProcessDB.GetNextFaxIDStr
@@ -356,7 +356,7 @@ Public Class ProcessMgr
             Dim syncNote As String = GetFileName(inFax.Files)
             ' The same duplicate check runs against fl_outfax, using the date chosen above. A
             ' match skips everything except fx.DeleteFax.
-            sqlLogDT = aLogDB.GetDT("SELECT faxid FROM fl_outfax WHERE syncnote = " & Quoted(syncNote) & " AND logdate=" & Hexed(Format(faxLogDate.ToString("MM/dd/yyyy"), "")))
+            sqlLogDT = aLogDB.GetDT("SELECT faxid FROM fl_outfax WHERE syncnote = " & Quoted(syncNote) & " AND logdate=" & Hexed(Format(faxLogDate.ToString("MM/dd/yyyy", Globalization.CultureInfo.InvariantCulture), "")))
             If sqlLogDT.Rows.Count = 0 Then
                 WriteLog(pStr & "Generating FaxID", ProcFaxOutFilePath)
                 Dim faxID As String = aProcessDB.GetNextFaxIDStr

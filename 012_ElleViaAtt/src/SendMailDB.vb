@@ -72,7 +72,7 @@ Public Class SendMailDB
         ' Uses a 12-hour clock with AM/PM, e.g. "02:05:00 PM". The comparison is strict, so a row
         ' due exactly now waits for the next batch.
         aSQL = "SELECT * FROM " & aTable & " WHERE active AND nexttrydate < " & _
-            UtilCommon.Hexed(Now.ToString("MM/dd/yyyy hh:mm:ss tt")) & " ORDER BY oid"
+            UtilCommon.Hexed(Now.ToString("MM/dd/yyyy hh:mm:ss tt", Globalization.CultureInfo.InvariantCulture)) & " ORDER BY oid"
         Dim aDT As DataTable = GetDT(aSQL)
         Return aDT
     End Function
