@@ -41,16 +41,14 @@ Imports System.IO
 
     If (File.Exists(aFile)) Then
       Try
-        Using fs As New FileStream(aFile, FileMode.Append, FileAccess.Write)
-        Using sw As New StreamWriter(fs)
+        Using fs As New FileStream(aFile, FileMode.Append, FileAccess.Write), sw As New StreamWriter(fs)
 
-        ' A Nothing info fails here and is reported to the event log.
-        sw.WriteLine(DateTime.Now & " " & InfoLvl & " " & info.ToString)
+          ' A Nothing info fails here and is reported to the event log.
+          sw.WriteLine(DateTime.Now & " " & InfoLvl & " " & info.ToString)
 
-        ' Closing flushes the buffered line, which would otherwise be lost.
-        sw.Close()
-        fs.Close()
-        End Using
+          ' Closing flushes the buffered line, which would otherwise be lost.
+          sw.Close()
+          fs.Close()
         End Using
       Catch d As DirectoryNotFoundException
         WriteEventLog(d.ToString, EventLogEntryType.Error)
@@ -64,14 +62,12 @@ Imports System.IO
         ' Ensures the folder exists before File.Create, which would otherwise throw for a
         ' missing folder. Does nothing if the folder already exists.
         aDirInfo = Directory.CreateDirectory(aDirInfo.FullName)
-        Using fs As FileStream = File.Create(aFile)
-        Using sw As New StreamWriter(fs)
+        Using fs As FileStream = File.Create(aFile), sw As New StreamWriter(fs)
 
-        sw.WriteLine(DateTime.Now & " " & InfoLvl & " " & info.ToString)
+          sw.WriteLine(DateTime.Now & " " & InfoLvl & " " & info.ToString)
 
-        sw.Close()
-        fs.Close()
-        End Using
+          sw.Close()
+          fs.Close()
         End Using
       Catch f As FileNotFoundException
         WriteEventLog(f.ToString, EventLogEntryType.Error)

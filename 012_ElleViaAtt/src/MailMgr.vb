@@ -22,50 +22,50 @@ Public Class MailMgr
         Try
             Using aSMTPClient As SmtpClient = GetSMTPClient(inServer, inPort, inUserID, inPassword, inEnableSSL)
 
-            Dim aMail As New MailMessage()
-            aMail.From = New MailAddress(inSenderEmail, inSenderName)
-            aMail.Sender = New MailAddress(inSenderEmail, inSenderName)
+                Dim aMail As New MailMessage()
+                aMail.From = New MailAddress(inSenderEmail, inSenderName)
+                aMail.Sender = New MailAddress(inSenderEmail, inSenderName)
 
-            Dim aRecipientList As List(Of String) = QuaroRel.UtilCommon.ConvListFromStr(inRecipients, ";")
+                Dim aRecipientList As List(Of String) = QuaroRel.UtilCommon.ConvListFromStr(inRecipients, ";")
 
-            For Each aRecipient As String In aRecipientList
-                aMail.To.Add(aRecipient)
-            Next
+                For Each aRecipient As String In aRecipientList
+                    aMail.To.Add(aRecipient)
+                Next
 
-            aMail.Subject = inSubject
-            aMail.Body = inBody
+                aMail.Subject = inSubject
+                aMail.Body = inBody
 
-            ' An empty path sends the message without an attachment. inAttName only sets the name
-            ' the recipient sees.
-            If inAttachPath <> "" Then
-                Dim aAttach As System.Net.Mail.Attachment
-                aAttach = New System.Net.Mail.Attachment(inAttachPath)
-                aAttach.Name = inAttName
-                aMail.Attachments.Add(aAttach)
-            End If
+                ' An empty path sends the message without an attachment. inAttName only sets the name
+                ' the recipient sees.
+                If inAttachPath <> "" Then
+                    Dim aAttach As System.Net.Mail.Attachment
+                    aAttach = New System.Net.Mail.Attachment(inAttachPath)
+                    aAttach.Name = inAttName
+                    aMail.Attachments.Add(aAttach)
+                End If
 
-            ' UTF-8 is set only when IsUnicode reports the subject or the body. Otherwise the
-            ' default encodings stay.
-            If QuaroRel.UtilCommon.IsUnicode(inSubject) = True Or QuaroRel.UtilCommon.IsUnicode(inBody) = True Then
-                aMail.SubjectEncoding = Text.Encoding.UTF8
-                aMail.BodyEncoding = Text.Encoding.UTF8
-            End If
+                ' UTF-8 is set only when IsUnicode reports the subject or the body. Otherwise the
+                ' default encodings stay.
+                If QuaroRel.UtilCommon.IsUnicode(inSubject) = True Or QuaroRel.UtilCommon.IsUnicode(inBody) = True Then
+                    aMail.SubjectEncoding = Text.Encoding.UTF8
+                    aMail.BodyEncoding = Text.Encoding.UTF8
+                End If
 
-            ' Send failures are caught here, so the log line below is written for every attempt.
-            ' On success its Err part is empty.
-            Try
-                aSMTPClient.Send(aMail)
-            Catch ex As Exception
-                aStatusMessage = QuaroRel.UtilCommon.GetExMessage(ex)
+                ' Send failures are caught here, so the log line below is written for every attempt.
+                ' On success its Err part is empty.
+                Try
+                    aSMTPClient.Send(aMail)
+                Catch ex As Exception
+                    aStatusMessage = QuaroRel.UtilCommon.GetExMessage(ex)
 
-            End Try
+                End Try
 
-            QuaroRel.UtilProc.WriteLog("MailMgr:FireEmail , Rcpt - " + inRecipients + " , Subj - " + inSubject + " , Err - " + aStatusMessage, UtilFluidMonitorAttendant.SMTPOutFilePath, "")
+                QuaroRel.UtilProc.WriteLog("MailMgr:FireEmail , Rcpt - " + inRecipients + " , Subj - " + inSubject + " , Err - " + aStatusMessage, UtilFluidMonitorAttendant.SMTPOutFilePath, "")
 
-            ' Releases the attachment's hold on its file.
-            aMail.Attachments.Dispose()
+                ' Releases the attachment's hold on its file.
+                aMail.Attachments.Dispose()
 
-            Return aStatusMessage
+                Return aStatusMessage
 
             End Using
 

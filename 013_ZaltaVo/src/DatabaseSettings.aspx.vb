@@ -249,23 +249,23 @@ Partial Public Class DatabaseSettings
     ' Test the DB Connection
     Protected Sub TestBtn_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles TestBtn.Click
         Try
-        aUpdateDBServer = New DBServer()
-        PopulateDBServerInfo()
-        Dim aDB As AbstractDB
-        If AccessRadio.Checked Then
-            aDB = New AccessDB()
-        Else
-            aDB = New SQLDB()
-        End If
-        ' The connection string is built from the values on the form, so unsaved settings can be
-        ' tested without being stored.
-        aUpdateDBServer.ConstructConnectionStr()
-        aDB.SetConnStr(aUpdateDBServer.DatastoreConnString)
-        If aDB.TestConnection() Then
-            Status.Text = "Database Connection Successful."
-        Else
-            Status.Text = "Database Connection Unsuccessful: " & aDB.DBStatus
-        End If
+            aUpdateDBServer = New DBServer()
+            PopulateDBServerInfo()
+            Dim aDB As AbstractDB
+            If AccessRadio.Checked Then
+                aDB = New AccessDB()
+            Else
+                aDB = New SQLDB()
+            End If
+            ' The connection string is built from the values on the form, so unsaved settings can be
+            ' tested without being stored.
+            aUpdateDBServer.ConstructConnectionStr()
+            aDB.SetConnStr(aUpdateDBServer.DatastoreConnString)
+            If aDB.TestConnection() Then
+                Status.Text = "Database Connection Successful."
+            Else
+                Status.Text = "Database Connection Unsuccessful: " & aDB.DBStatus
+            End If
         Catch ex As Exception
             UtilWeb.ShowEx(Status, ex)
         End Try

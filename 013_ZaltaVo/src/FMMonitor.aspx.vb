@@ -90,45 +90,45 @@ Public Class FMMonitor
         ' The row is looked up by port, but written back through its "pos" value used as a
         ' position in Rows, so "pos" must match the row's position in the shared table.
         SyncLock MonitorLock
-        aRow = aDT.Rows.Find(aFax.SentPort)
+            aRow = aDT.Rows.Find(aFax.SentPort)
 
-        If Not aRow Is Nothing Then
-            Dim aIndex As Integer = CInt(aRow.Item("pos"))
-            aHashTable("status") = UtilFM.GetFMFaxStatus(aFax.FaxStatus)
-            If aFax.Speed = 0 Then aHashTable("speed") = "" Else aHashTable("speed") = aFax.Speed.ToString
-            If aFax.TotalPages = 0 Then
-                aHashTable("percent") = ""
-                aHashTable("pagesent") = ""
-            Else
-                ' On a recipient retry, the percent is blank and only the total page count is
-                ' shown.
-                If aFax.Log = DataTech.FaxManNet.FaxLog.RecipientRetry Then
+            If Not aRow Is Nothing Then
+                Dim aIndex As Integer = CInt(aRow.Item("pos"))
+                aHashTable("status") = UtilFM.GetFMFaxStatus(aFax.FaxStatus)
+                If aFax.Speed = 0 Then aHashTable("speed") = "" Else aHashTable("speed") = aFax.Speed.ToString
+                If aFax.TotalPages = 0 Then
                     aHashTable("percent") = ""
-                    aHashTable("pagesent") = aFax.TotalPages.ToString
+                    aHashTable("pagesent") = ""
                 Else
-                    ' Both zero means nothing has gone out yet, so the cells stay blank.
-                    If aFax.PercentageComplete = 0 And aFax.PagesSent = 0 Then
+                    ' On a recipient retry, the percent is blank and only the total page count is
+                    ' shown.
+                    If aFax.Log = DataTech.FaxManNet.FaxLog.RecipientRetry Then
                         aHashTable("percent") = ""
-                        aHashTable("pagesent") = ""
+                        aHashTable("pagesent") = aFax.TotalPages.ToString
                     Else
-                        aHashTable("percent") = aFax.PercentageComplete.ToString + "%"
-                        If aFax.PagesSent >= aFax.TotalPages Then
-                            aHashTable("pagesent") = (aFax.TotalPages).ToString + " of " + aFax.TotalPages.ToString
+                        ' Both zero means nothing has gone out yet, so the cells stay blank.
+                        If aFax.PercentageComplete = 0 And aFax.PagesSent = 0 Then
+                            aHashTable("percent") = ""
+                            aHashTable("pagesent") = ""
                         Else
-                            aHashTable("pagesent") = (aFax.PagesSent + 1).ToString + " of " + aFax.TotalPages.ToString
+                            aHashTable("percent") = aFax.PercentageComplete.ToString + "%"
+                            If aFax.PagesSent >= aFax.TotalPages Then
+                                aHashTable("pagesent") = (aFax.TotalPages).ToString + " of " + aFax.TotalPages.ToString
+                            Else
+                                aHashTable("pagesent") = (aFax.PagesSent + 1).ToString + " of " + aFax.TotalPages.ToString
+                            End If
                         End If
                     End If
                 End If
+                aHashTable("faxno") = aFax.FaxNumber
+                aHashTable("remoteid") = aFax.RemoteID
+                Application("MonitorHT").Rows(aIndex)("status") = aHashTable("status")
+                Application("MonitorHT").Rows(aIndex)("percent") = aHashTable("percent")
+                Application("MonitorHT").Rows(aIndex)("pagesent") = aHashTable("pagesent")
+                Application("MonitorHT").Rows(aIndex)("speed") = aHashTable("speed")
+                Application("MonitorHT").Rows(aIndex)("faxno") = aHashTable("faxno")
+                Application("MonitorHT").Rows(aIndex)("remoteid") = aHashTable("remoteid")
             End If
-            aHashTable("faxno") = aFax.FaxNumber
-            aHashTable("remoteid") = aFax.RemoteID
-            Application("MonitorHT").Rows(aIndex)("status") = aHashTable("status")
-            Application("MonitorHT").Rows(aIndex)("percent") = aHashTable("percent")
-            Application("MonitorHT").Rows(aIndex)("pagesent") = aHashTable("pagesent")
-            Application("MonitorHT").Rows(aIndex)("speed") = aHashTable("speed")
-            Application("MonitorHT").Rows(aIndex)("faxno") = aHashTable("faxno")
-            Application("MonitorHT").Rows(aIndex)("remoteid") = aHashTable("remoteid")
-        End If
         End SyncLock
     End Sub
 

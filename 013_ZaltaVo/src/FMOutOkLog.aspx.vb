@@ -129,21 +129,21 @@ Partial Public Class FMOutOkLog
                     For Each aNo As Hashtable In aNosTab
                         If FixNull(aRow("filepath")) <> "" AndAlso System.IO.File.Exists(CType(aRow("filepath"), String)) Then
                             Using aMail As New MailMessage(), aSmtp As New SmtpClient()
-                            'Attachments
-                            If System.IO.File.Exists(CType(aRow("filepath"), String)) Then aMail.Attachments.Add(New Attachment(CType(aRow("filepath"), String)))
-                            'Send to
-                            aMail.From = New MailAddress(aEmailFrom)
-                            aMail.To.Add(New MailAddress(aNo("faxno") & "@" & aDomain))
-                            aMail.Subject = ""
-                            aMail.Body = ""
+                                'Attachments
+                                If System.IO.File.Exists(CType(aRow("filepath"), String)) Then aMail.Attachments.Add(New Attachment(CType(aRow("filepath"), String)))
+                                'Send to
+                                aMail.From = New MailAddress(aEmailFrom)
+                                aMail.To.Add(New MailAddress(aNo("faxno") & "@" & aDomain))
+                                aMail.Subject = ""
+                                aMail.Body = ""
 
-                            aSmtp.Host = "localhost"
-                            aSmtp.Port = FixNull(aRowSMTP("smtpport"))
-                            aSmtp.Send(aMail)
-                            For Each aAttach As Attachment In aMail.Attachments
-                                aAttach.Dispose()
-                            Next
-                            aSuccess = True
+                                aSmtp.Host = "localhost"
+                                aSmtp.Port = FixNull(aRowSMTP("smtpport"))
+                                aSmtp.Send(aMail)
+                                For Each aAttach As Attachment In aMail.Attachments
+                                    aAttach.Dispose()
+                                Next
+                                aSuccess = True
                             End Using
                         End If
                     Next

@@ -122,71 +122,71 @@ Partial Class FMSendSMS
         Dim aToMail As String = ""
         Dim msg As String = ""
         Try
-        aSmtpDomain = inFluidSMSRow("domainname")
-        If aSmtpDomain <> "" Then
-            If Not inNosStr.Equals("") Then
-                Dim nosList As Object
-                ' Typed numbers are separated by semicolons and blank entries are skipped. For
-                ' example, "0123; ;456" gives "0123@" and "456@" plus the domain.
-                nosList = Split(inNosStr, ";")
-                For Each aNos In nosList
-                    If Trim(aNos) <> "" Then
-                        aMailList.Add(Trim(aNos) & "@" & aSmtpDomain)
-                    End If
-                Next
-            End If
-
-            If Not inContactsGroupStr.Equals("") Then
-                aContacts = aConfigDB.GetContactsByGroup(inContactsGroupStr, "mobileno")
-                For Each aContactRow In aContacts.Rows
-                    If FixNull(aContactRow("mobileno")) <> "" Then
-                        aMailList.Add(FixNull(aContactRow("mobileno")) & "@" & aSmtpDomain)
-                    End If
-                Next
-            End If
-
-            If Not inContactsStr.Equals("") Then
-                aContacts = aConfigDB.GetKeyListDT(aContactTable, "oid", inContactsStr)
-                For Each aContactRow In aContacts.Rows
-                    If FixNull(aContactRow("mobileno")) <> "" Then
-                        aMailList.Add(FixNull(aContactRow("mobileno")) & "@" & aSmtpDomain)
-                    End If
-                Next
-            End If
-
-            If aMailList.Count > 0 Then
-                aMailMsg.From = New System.Net.Mail.MailAddress(inInfo("sender"))
-
-                For Each amail In aMailList
-                    aMailMsg.To.Add(New System.Net.Mail.MailAddress(amail))
-                Next
-
-                ' The padding goes on after the content is trimmed, so it is always at the end of
-                ' the body.
-                aMailMsg.Body = Trim(inInfo("content")) & "                                                                              "
-                aMailMsg.BodyEncoding = System.Text.Encoding.ASCII
-                aMailMsg.IsBodyHtml = False
-
-                ' The body is ASCII unless IsUnicode reports Unicode text in the subject or
-                ' content. The subject here is a fixed literal, so the content decides.
-                If QuaroRel.UtilCommon.IsUnicode(inInfo("subject")) Or QuaroRel.UtilCommon.IsUnicode(inInfo("content")) Then
-                    aMailMsg.SubjectEncoding = System.Text.Encoding.Unicode
-                    aMailMsg.BodyEncoding = System.Text.Encoding.Unicode
+            aSmtpDomain = inFluidSMSRow("domainname")
+            If aSmtpDomain <> "" Then
+                If Not inNosStr.Equals("") Then
+                    Dim nosList As Object
+                    ' Typed numbers are separated by semicolons and blank entries are skipped. For
+                    ' example, "0123; ;456" gives "0123@" and "456@" plus the domain.
+                    nosList = Split(inNosStr, ";")
+                    For Each aNos In nosList
+                        If Trim(aNos) <> "" Then
+                            aMailList.Add(Trim(aNos) & "@" & aSmtpDomain)
+                        End If
+                    Next
                 End If
 
-                aMailMsg.Subject = inInfo("subject")
+                If Not inContactsGroupStr.Equals("") Then
+                    aContacts = aConfigDB.GetContactsByGroup(inContactsGroupStr, "mobileno")
+                    For Each aContactRow In aContacts.Rows
+                        If FixNull(aContactRow("mobileno")) <> "" Then
+                            aMailList.Add(FixNull(aContactRow("mobileno")) & "@" & aSmtpDomain)
+                        End If
+                    Next
+                End If
 
-                ' Mail always goes to the local server, on the port in the first fl_sys_config
-                ' row.
-                aSmtpClient.Host = "127.0.0.1"
-                aSmtpClient.Port = aConfigDB.GetDT("SELECT * FROM fl_sys_config").Rows(0)("SmtpPort")
-                aSmtpClient.Send(aMailMsg)
+                If Not inContactsStr.Equals("") Then
+                    aContacts = aConfigDB.GetKeyListDT(aContactTable, "oid", inContactsStr)
+                    For Each aContactRow In aContacts.Rows
+                        If FixNull(aContactRow("mobileno")) <> "" Then
+                            aMailList.Add(FixNull(aContactRow("mobileno")) & "@" & aSmtpDomain)
+                        End If
+                    Next
+                End If
+
+                If aMailList.Count > 0 Then
+                    aMailMsg.From = New System.Net.Mail.MailAddress(inInfo("sender"))
+
+                    For Each amail In aMailList
+                        aMailMsg.To.Add(New System.Net.Mail.MailAddress(amail))
+                    Next
+
+                    ' The padding goes on after the content is trimmed, so it is always at the end of
+                    ' the body.
+                    aMailMsg.Body = Trim(inInfo("content")) & "                                                                              "
+                    aMailMsg.BodyEncoding = System.Text.Encoding.ASCII
+                    aMailMsg.IsBodyHtml = False
+
+                    ' The body is ASCII unless IsUnicode reports Unicode text in the subject or
+                    ' content. The subject here is a fixed literal, so the content decides.
+                    If QuaroRel.UtilCommon.IsUnicode(inInfo("subject")) Or QuaroRel.UtilCommon.IsUnicode(inInfo("content")) Then
+                        aMailMsg.SubjectEncoding = System.Text.Encoding.Unicode
+                        aMailMsg.BodyEncoding = System.Text.Encoding.Unicode
+                    End If
+
+                    aMailMsg.Subject = inInfo("subject")
+
+                    ' Mail always goes to the local server, on the port in the first fl_sys_config
+                    ' row.
+                    aSmtpClient.Host = "127.0.0.1"
+                    aSmtpClient.Port = aConfigDB.GetDT("SELECT * FROM fl_sys_config").Rows(0)("SmtpPort")
+                    aSmtpClient.Send(aMailMsg)
+                Else
+                    msg = "There are no recipients with a mobile no."
+                End If
             Else
-                msg = "There are no recipients with a mobile no."
+                msg = "The smtp domain is empty."
             End If
-        Else
-            msg = "The smtp domain is empty."
-        End If
         Finally
             aMailMsg.Dispose()
             aSmtpClient.Dispose()
