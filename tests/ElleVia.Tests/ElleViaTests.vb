@@ -6,15 +6,17 @@ Imports DataTech.FaxManNet
 Public Class ElleViaTests
     Inherits FaxServer
 
-    Private Shared Function Mail(ByVal inFrom As String, ByVal inTo As String, ByVal inFile As String) As MailMessage
+    Private Shared Function Mail(ByVal inFrom As String, ByVal inTo As String, ByVal ParamArray inFiles() As String) As MailMessage
         Dim aMail As New MailMessage(inFrom, inTo, "Quote", "")
-        aMail.Attachments.Add(New Attachment(inFile))
+        For Each aFile As String In inFiles
+            aMail.Attachments.Add(New Attachment(aFile))
+        Next
         Return aMail
     End Function
 
     ''' <summary>A mail to one fax number through the SMTP side, then the process timer's mail step.</summary>
-    Private Sub MailToFax(ByVal inFrom As String, ByVal inFile As String)
-        Smtp.Send(Mail(inFrom, "5551000@fax.example.org", Document(inFile)))
+    Private Sub MailToFax(ByVal inFrom As String, ByVal ParamArray inFiles() As String)
+        Smtp.Send(Mail(inFrom, "5551000@fax.example.org", inFiles.Select(AddressOf Document).ToArray()))
         Call New ReceiveMailDB().BatchProcEmail()
     End Sub
 
@@ -59,6 +61,17 @@ Public Class ElleViaTests
         Assert.NotNull(RoutingLineHT(1))
         Assert.Equal({"dave@example.org"}, RoutingAllHT.Keys.Cast(Of String))
         Assert.Equal("fax@example.org", AdminEmail)
+    End Sub
+
+    <Fact>
+    Public Sub WithoutAFaxServerRowTheOtherSettingsStillLoad()
+        Config.ExecSQL("DELETE FROM fl_fmserver")
+        SentHT = Nothing
+        RoutingAllHT = Nothing
+        Start()
+
+        Assert.Equal(0, CInt(SentHT("sentokfiletype")))
+        Assert.Equal({"dave@example.org"}, RoutingAllHT.Keys.Cast(Of String))
     End Sub
 
     <Fact>
@@ -122,6 +135,27 @@ Public Class ElleViaTests
 
         Assert.Empty(fx.QueryLog(""))
         Assert.Contains("quote.tif - Blocked", CStr(Rows(Mails, "fl_sendmail").Single()("body")))
+    End Sub
+
+    <Fact>
+    Public Sub IgnoredAttachmentIsLeftOutOfTheFax()
+        Add(Config, "fl_conversion", "fileext", "PDF", "fileaction", 0)
+        Start()
+        MailToFax("alice@example.org", "quote.tif", "terms.pdf")
+
+        Assert.Equal(1, fx.QueryLog("").Single().TotalPages)
+    End Sub
+
+    <Fact>
+    Public Sub MailThatFailsInProcessingGetsANoticeAndNoFax()
+        Start()
+        Dim aCmd As String = App & "working/upload/cmd.ffd"
+        File.WriteAllText(aCmd, "<ellevia><recipients>")
+        Smtp.Send(Mail("alice@example.org", "5551000@fax.example.org", Document("quote.tif"), aCmd))
+        Call New ReceiveMailDB().BatchProcEmail()
+
+        Assert.Empty(fx.QueryLog(""))
+        Assert.Equal({"alice@example.org"}, Notices())
     End Sub
 
     <Fact>
