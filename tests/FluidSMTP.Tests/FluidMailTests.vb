@@ -60,11 +60,33 @@ Public Class FluidMailTests
         End Function
     End Class
 
-    Private Shared Sub Send(ByVal inPort As Integer, ByVal inTo As String, Optional ByVal inLogin As NetworkCredential = Nothing)
+    Private Shared Sub Send(ByVal inPort As Integer, ByVal inTo As String, Optional ByVal inLogin As NetworkCredential = Nothing, Optional ByVal inFrom As String = "alice@corp.test")
         Using aClient As New SmtpClient("127.0.0.1", inPort) With {.Credentials = inLogin}
-            aClient.Send("alice@corp.test", inTo, "Hello", "Meeting at 10.")
+            aClient.Send(inFrom, inTo, "Hello", "Meeting at 10.")
         End Using
     End Sub
+
+    ''' <summary>An SMTP session on its own connection, open until disposed: each line said gets the server's reply.</summary>
+    Private Class Session
+        Implements IDisposable
+        Private ReadOnly aClient As TcpClient, aReader As StreamReader, aWriter As StreamWriter
+
+        Public Sub New(ByVal inPort As Integer)
+            aClient = New TcpClient("127.0.0.1", inPort)
+            aReader = New StreamReader(aClient.GetStream())
+            aWriter = New StreamWriter(aClient.GetStream()) With {.AutoFlush = True, .NewLine = vbCrLf}
+            aReader.ReadLine()
+        End Sub
+
+        Public Function Say(ByVal inLine As String) As String
+            aWriter.WriteLine(inLine)
+            Return aReader.ReadLine()
+        End Function
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            aClient.Close()
+        End Sub
+    End Class
 
     Private Function Pending() As String()
         Return aLog.GetDT("SELECT Recipient FROM fl_smsout WHERE Status = 'PENDING' ORDER BY Recipient").Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))).ToArray()
@@ -87,6 +109,27 @@ Public Class FluidMailTests
     End Sub
 
     <Fact>
+    Public Sub AddressesAreReadWithOrWithoutAngleBracketsEachOnce()
+        Dim aMgr As New FluidSMTP.ProcessMgr
+
+        Assert.Equal("91234567@sms.test;1002@sms.test", aMgr.ExtractEmailAddresses("91234567@sms.test, ""X"" <1002@sms.test>"))
+        Assert.Equal("91234567@sms.test", aMgr.ExtractEmailAddresses("""91234567@sms.test"" <91234567@sms.test>"))
+    End Sub
+
+    <Fact>
+    Public Sub ABounceIsNotQueuedButASenderWithALongTopLevelDomainIs()
+        Dim aPort As Integer = New Service(False).Smtp
+        Using aSession As New Session(aPort)
+            For Each aLine As String In {"MAIL FROM:<>", "RCPT TO:<1001@sms.test>", "DATA", "From: <>" & vbCrLf & "To: 1001@sms.test" & vbCrLf & vbCrLf & "Undeliverable." & vbCrLf & "."}
+                aSession.Say(aLine)
+            Next
+        End Using
+        Send(aPort, "1002@sms.test", inFrom:="alerts@monitor.example")
+
+        Assert.Equal({"1002@sms.test"}, Pending())
+    End Sub
+
+    <Fact>
     Public Sub WhenAuthenticationIsNeededOnlyMailOfAUserWithItsPasswordIsQueued()
         Dim aPort As Integer = New Service(True).Smtp
 
@@ -95,6 +138,17 @@ Public Class FluidMailTests
         Send(aPort, "1003@sms.test", New NetworkCredential("admin", "admin"))
 
         Assert.Equal({"1003@sms.test"}, Pending())
+    End Sub
+
+    <Fact>
+    Public Sub ALoginInOneSessionLetsNoMailInFromAnother()
+        Dim aPort As Integer = New Service(True).Smtp
+        Using aSession As New Session(aPort)
+            Assert.StartsWith("235", aSession.Say("AUTH PLAIN " & Convert.ToBase64String(Text.Encoding.UTF8.GetBytes(vbNullChar & "admin" & vbNullChar & "admin"))))
+
+            Assert.Throws(Of SmtpException)(Sub() Send(aPort, "1001@sms.test"))
+        End Using
+        Assert.Empty(Pending())
     End Sub
 
     <Fact>
