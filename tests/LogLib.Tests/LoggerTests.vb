@@ -22,4 +22,15 @@ Public Class LoggerTests
         Assert.True(Date.TryParse(aLines(1).Substring(0, aLines(1).Length - " ERROR second".Length), New Date))
     End Sub
 
+    <Fact>
+    Public Sub FailedWriteReleasesTheLogFileForTheNextWrite()
+        Dim aFolder As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"), "logs")
+        Dim aLogger As New Logger With {.LogPath = aFolder, .DebugMode = True}
+
+        aLogger.Info(Nothing, "INFO", "svc.log")
+        aLogger.Info("after", "INFO", "svc.log")
+
+        Assert.EndsWith(" INFO after", File.ReadAllLines(Path.Combine(aFolder, "svc.log")).Single())
+    End Sub
+
 End Class
