@@ -197,6 +197,32 @@ Public Class FluidServiceTests
     End Sub
 
     <Fact>
+    Public Sub PolledMailQueuesOnlyNumbersWhateverTheDomainCaseAndSendsThem()
+        Modem("m1", 1)
+        Dim aPop As LineResponder = LineResponder.Pop3("From: <joe@example.com>" & vbCrLf &
+            "To: <0123@SMS.Example.COM>, <+4412345@sms.example.com>, <abc@sms.example.com>" & vbCrLf & "Subject: hi" & vbCrLf & vbCrLf & "hello")
+        Put(aCfg, "fl_mailserver", 0, "server", "127.0.0.1", "port", CStr(aPop.Port), "userid", "joe", "pwd", "pw", "svr_type", 2, "active", True)
+
+        Call New POPMgr().ConnectPOPSvr(Nothing)
+        FluidMgr.ProcessMsgThread()
+        FluidMgr.ProcessMsgThread()
+
+        Assert.Equal({"0123@SMS.Example.COM", "+4412345@sms.example.com"}, aLog.GetDT("SELECT Recipient FROM fl_smsout ORDER BY oid").Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
+        Assert.Equal({"0123" & vbCrLf & "hello", "+4412345" & vbCrLf & "hello"}, Sent("m1"))
+    End Sub
+
+    <Fact>
+    Public Sub AMailThatFailsDoesNotStopThePollFromFinishing()
+        aCfg.ExecSQL("DELETE FROM fl_smtp_domain")
+        Dim aPop As LineResponder = LineResponder.Pop3("From: <joe@example.com>" & vbCrLf & "To: <0123@sms.example.com>" & vbCrLf & "Subject: hi" & vbCrLf & vbCrLf & "hello")
+        Put(aCfg, "fl_mailserver", 0, "server", "127.0.0.1", "port", CStr(aPop.Port), "userid", "joe", "pwd", "pw", "svr_type", 2, "active", True)
+
+        Call New POPMgr().ConnectPOPSvr(Nothing)
+
+        Assert.Equal("SUCCESS", Value(aCfg, "SELECT status FROM fl_mailserver WHERE svr_type = 2"))
+    End Sub
+
+    <Fact>
     Public Sub FinishedMessagesAreDeletedAfterTheirTime()
         Put(aCfg, "fl_transmission_option", aOption, "AutoDelete", True, "AutoDeleteMin", 30)
         Put(aLog, "fl_smsout", 0, "LogDate", Now.AddHours(-2), "Status", "SUCCESS", "TransmissionOid", aOption)
