@@ -3,7 +3,8 @@ Imports Xunit
 
 ' The fax server configuration pages' jobs outside the pages: LDAP login and the LDAP user list
 ' against Debian's slapd (started here on 127.0.0.1), the fax-service check that guards the device
-' pages, the send-line and cover-page lists, the Receive Options page on fresh data.
+' pages, the send-line and cover-page lists, the Receive Options page on fresh data, the save of the
+' cover-page and contact-group popups.
 Partial Public Class SiteTests
 
     ''' <summary>slapd on a free port of 127.0.0.1 with a directory of AD-style accounts; slapd takes
@@ -183,6 +184,51 @@ Partial Public Class SiteTests
         Assert.Equal({"plain.htm", "sales.htm"}, aPages.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("filename"))))
         Assert.Equal({"False", ""}, {aPages.Rows(0)("isdefault"), aPages.Rows(0)("users")})
         Assert.Equal({"True", "Ann (ann@example.org) "}, {aPages.Rows(1)("isdefault"), aPages.Rows(1)("users")})
+    End Sub
+
+    Private Class TestCoverpages
+        Inherits Coverpages
+
+        ''' <summary>Opens the cover page in the popup and saves it unchanged; the popup's close flag.</summary>
+        Public Function OpenAndSave(ByVal inFileName As String) As String
+            OldFileName = New HiddenField
+            FileName = New ASPxTextBox
+            IsDefault = New ASPxCheckBox
+            SelectGridView = New DevExpress.Web.ASPxGridView.ASPxGridView
+            EditStatus = New Label
+            SaveButton = New ASPxButton
+            EditStatusPanel = New DevExpress.Web.ASPxCallbackPanel.ASPxCallbackPanel
+            DisplayRecord(inFileName)
+            SaveRecord()
+            Return EditStatusPanel.JSProperties("cpClose")
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub DefaultCoverPageSavedUnchangedStaysTheDefault()
+        Dim aDB As New FlShared.ConfigDB
+        aDB.ExecSQL("INSERT INTO fl_coverpage (filename, isdefault, useroid) VALUES ('sales.htm', 1, -1)")
+        Assert.Equal("1", New TestCoverpages().OpenAndSave("sales.htm"))
+        Assert.True(CBool(aDB.GetFirstRow("fl_coverpage")("isdefault")))
+    End Sub
+
+    Private Class TestContactGroups
+        Inherits ContactGroups
+
+        ''' <summary>The popup's close flag and status after saving the group under the key.</summary>
+        Public Function Save(ByVal inOID As String, ByVal inName As String) As String()
+            OID = New HiddenField With {.Value = inOID}
+            GroupName = New ASPxTextBox With {.Text = inName}
+            EditStatus = New Label
+            EditStatusPanel = New DevExpress.Web.ASPxCallbackPanel.ASPxCallbackPanel
+            SaveRecord()
+            Return {EditStatusPanel.JSProperties("cpClose"), EditStatus.Text}
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub ContactGroupDeletedMeanwhileIsNotSavedAndThePopupStaysOpen()
+        Assert.Equal({"", "No data returned."}, New TestContactGroups().Save("999", "Sales"))
     End Sub
 
 End Class

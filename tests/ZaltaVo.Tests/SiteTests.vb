@@ -3,8 +3,8 @@ Imports Xunit
 
 ' The site's own classes as its pages call them: login and the page checks (LoginMgr), the menu
 ' trimmed by the licence, the licence page's key check, the fax queue (FaxmanMgr), the service
-' state text (Localizer), the log's document link, the line monitor. One class, since the page
-' tests set HttpContext.Current.
+' state text (Localizer), the log's document link, the desktop client's send-fax page, the line
+' monitor. One class, since the page tests set HttpContext.Current.
 Public Class SiteTests
 
     Public Sub New()
@@ -131,6 +131,39 @@ Public Class SiteTests
         Call New TestShowDocument().ProcessRequest(aContext)
 
         Assert.Equal("file", aContext.Response.ContentType)
+    End Sub
+
+    ' The desktop client opens the send page for its upload, named "<time>~<email>~<name>", without a login.
+    Private Class TestSendFax
+        Inherits FMSendFax
+        Protected Overrides ReadOnly Property SupportAutoEvents As Boolean = False
+
+        ''' <summary>The session user after the client opens the page for the address and file.</summary>
+        Public Function Open(ByVal inEmail As String, ByVal inFileName As String) As DataRow
+            Embed = New DevExpress.Web.ASPxHiddenField.ASPxHiddenField
+            FromClientFileLink = New DevExpress.Web.ASPxEditors.ASPxHyperLink
+            filebrowserow = New UI.HtmlControls.HtmlTableRow
+            filestaticrow = New UI.HtmlControls.HtmlTableRow
+            SendButton = New DevExpress.Web.ASPxEditors.ASPxButton
+            SenderEmail = New DevExpress.Web.ASPxEditors.ASPxLabel
+            Status = New Label
+            DataGridView = New DevExpress.Web.ASPxGridView.ASPxGridView
+            Dim aContext As HttpContext = NewContext("email=" & inEmail & "&filename=" & inFileName)
+            ProcessRequest(aContext)
+            Return aContext.Session("User")
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub ClientSendFaxLogsInOnlyForAFileUploadedForThatAddress()
+        Call New FlShared.ConfigDB().ExecSQL("INSERT INTO fl_user (userid, username, email, usertype) VALUES ('ann', 'Ann', 'ann@example.org', 'Local')")
+        Dim aUpload As String = FlShared.UtilElleVia.GetFileUploadPath()
+        IO.Directory.CreateDirectory(aUpload)
+        IO.File.WriteAllText(aUpload & "1~ann@example.org~a.tif", "")
+        IO.File.WriteAllText(aUpload & "1~bob@example.org~b.tif", "")
+        Assert.Equal("Ann", New TestSendFax().Open("ann@example.org", "1~ann@example.org~a.tif")("username"))
+        Assert.Null(New TestSendFax().Open("ann@example.org", "2~ann@example.org~none.tif"))
+        Assert.Null(New TestSendFax().Open("ann@example.org", "1~bob@example.org~b.tif"))
     End Sub
 
     ' The monitor page listens to the fax engine; a fax the engine sends shows on its line.

@@ -154,6 +154,22 @@ Partial Public Class SiteTests
             TestEmailBtn_Click(Nothing, EventArgs.Empty)
             Return Status.Text
         End Function
+
+        ''' <summary>Opens the page, which chooses the first profile, and deletes that one.</summary>
+        Public Sub DeleteFirst()
+            ProfileNameDList = New DropDownList
+            ProfileNameText = New TextBox
+            MailServer = New TextBox
+            MailPort = New TextBox
+            MailUserID = New TextBox
+            MailPassword = New TextBox
+            EnableSSLCheck = New CheckBox
+            FrEmailText = New TextBox
+            ToEmailText = New TextBox
+            Status = New Label
+            Page_Load(Nothing, EventArgs.Empty)
+            DelBtn_Click(Nothing, EventArgs.Empty)
+        End Sub
     End Class
 
     <Fact>
@@ -162,6 +178,16 @@ Partial Public Class SiteTests
         Dim aPage As TestMailSettings = SmsPage(New TestMailSettings)
         Assert.Equal("Test Email Sent Successfully", aPage.SendTest(MailProfile(aPage, 1, aServer.Port)))
         Assert.Contains("Subject: Test Email Subject", aServer.Text())
+    End Sub
+
+    <Fact>
+    Public Sub DeletingTheFirstOfThreeSmtpProfilesKeepsTheOtherTwo()
+        Dim aMgr As New MailServerInfoMgr
+        For Each aName As String In {"a", "b", "c"}
+            aMgr.AddServerInfo(New ServerInfo With {.ProfileName = aName, .Server = "127.0.0.1", .Port = 25, .SvrType = 1})
+        Next
+        SmsPage(New TestMailSettings).DeleteFirst()
+        Assert.Equal({"b", "c"}, aMgr.GetServerInfoList(1, False).Cast(Of ServerInfo).Select(Function(p) p.ProfileName))
     End Sub
 
     Private Class TestPop3Settings
@@ -220,13 +246,18 @@ Partial Public Class SiteTests
     End Sub
 
     <Fact>
+    Public Sub AllUsersListIncludesAUserWithoutATransmissionGroup()
+        Assert.Equal({"admin"}, New UserMgr().GetAllUsers().Rows.Cast(Of DataRow).Select(Function(r) CStr(r("userid"))))
+    End Sub
+
+    <Fact>
     Public Sub NewTransmissionGroupCopiesTheDefaultGroupButIsNoDefault()
         Dim aMgr As New TransmissionOptionMgr
         aMgr.AddTransmissionOption(New Hashtable From {{"TransmissionGpName", "Standard"}})
-        aMgr.ExecSQL("UPDATE fl_transmission_option SET IsDefault = 1, SendSMS = 0, SendEmail = 1, FailureRetries = 2, RetryMin = 5, SendMethod = 2, MessageSettings = '{UserName}: {MessageText}'")
+        aMgr.ExecSQL("UPDATE fl_transmission_option SET IsDefault = 1, SendSMS = 0, SendEmail = 1, FailureRetries = 2, RetryMin = 5, SendMethod = 2, RouteUserMSvrOid = 3, MessageSettings = '{UserName}: {MessageText}'")
         aMgr.AddTransmissionOption(New Hashtable From {{"TransmissionGpName", "VIP"}})
         Dim aVip As DataRow = aMgr.GetTransmissionList().Select("TransmissionGpName = 'VIP'")(0)
-        Assert.Equal({"False", "False", "True", "2", "5", "2", "{UserName}: {MessageText}"}, {"IsDefault", "SendSMS", "SendEmail", "FailureRetries", "RetryMin", "SendMethod", "MessageSettings"}.Select(Function(c) CStr(aVip(c))))
+        Assert.Equal({"False", "False", "True", "2", "5", "2", "3", "{UserName}: {MessageText}"}, {"IsDefault", "SendSMS", "SendEmail", "FailureRetries", "RetryMin", "SendMethod", "RouteUserMSvrOid", "MessageSettings"}.Select(Function(c) CStr(aVip(c))))
     End Sub
 
     <Fact>
