@@ -49,6 +49,11 @@ Public Class FaxMgr
             fx.Server.ReceivePath = UtilElleVia.GetFaxReceivePendingPath()
 
             aRow = aConfigDB.GetFirstRow("fl_fmserver")
+            ' Without the row, every setting takes the value an empty column gives.
+            If aRow Is Nothing Then
+                UtilProc.WriteLog(sStep & "fl_fmserver row not found", InitFilePath, "")
+                aRow = aConfigDB.GetDT("SELECT * FROM fl_fmserver").NewRow()
+            End If
 
             Dim aServerCSID As String = ""
             If Not aRow Is Nothing Then
@@ -138,32 +143,6 @@ Public Class FaxMgr
                 DialHT.Item("dialprefix") = UtilCommon.FixNull(aRow.Item("dialprefix"))
                 DialHT.Item("intlremove") = UtilCommon.FixNull(aRow.Item("intlremove"))
                 DialHT.Item("intlprefix") = UtilCommon.FixNull(aRow.Item("intlprefix"))
-
-            Else
-                SentHT = New Hashtable
-                SentHT.Item("sentokfiletype") = 0
-                SentHT.Item("sentokfilename") = ""
-                SentHT.Item("sentokfndecoder") = UtilDataTransform.GetFileNameDecoder("")
-                SentHT.Item("sentokdel") = False
-                SentHT.Item("sentokdeltimespan") = TimeSpan.MaxValue
-                SentHT.Item("sentfailfiletype") = 0
-                SentHT.Item("sentfailfilename") = ""
-                SentHT.Item("sentfailfndecoder") = UtilDataTransform.GetFileNameDecoder("")
-                SentHT.Item("sentfaildel") = False
-                SentHT.Item("sentfaildeltimespan") = TimeSpan.MaxValue
-
-                RcvHT = New Hashtable
-                RcvHT.Item("rcvokfiletype") = 0
-                RcvHT.Item("rcvokfilename") = ""
-                RcvHT.Item("rcvokfndecoder") = UtilDataTransform.GetFileNameDecoder("")
-                RcvHT.Item("rcvokdel") = False
-                RcvHT.Item("rcvokdeltimespan") = TimeSpan.MaxValue
-
-                DialHT = New Hashtable
-                DialHT.Item("dialprefix") = ""
-                DialHT.Item("intlremove") = ""
-                DialHT.Item("intlprefix") = ""
-                UtilProc.WriteLog(sStep & "fl_fmserver row not found", InitFilePath, "")
 
             End If
 
