@@ -371,10 +371,11 @@ Public Class LogMgr
                 aProcessDB = New ProcessDB
                 absValue = 0
                 For Each aSharpAtt As SharpAttachment In aMsg.Attachments
-                    If Not UtilElleVia.IsCmdExt(aSharpAtt.Name) AndAlso Not (FluidMailConstants.ConversionHT.Contains(System.IO.Path.GetExtension(aSharpAtt.Name).ToUpper) AndAlso CInt(FluidMailConstants.ConversionHT(System.IO.Path.GetExtension(aSharpAtt.Name).ToUpper)) = 0) Then
+                    aExt = System.IO.Path.GetExtension(aSharpAtt.Name).ToUpper
+                    ' Command files and the types set to ignore (action 0) stay out of the fax.
+                    If Not UtilElleVia.IsCmdExt(aSharpAtt.Name) AndAlso Not (FluidMailConstants.ConversionHT.Contains(aExt) AndAlso CInt(FluidMailConstants.ConversionHT(aExt)) = 0) Then
                         Dim strname As String = aSharpAtt.Name
                         absValue = absValue + 1
-                        aExt = System.IO.Path.GetExtension(aSharpAtt.Name).ToUpper
                         aSharpAtt.Name = absValue.ToString & aExt
                         aSharpAtt.Save(aTempFolder, True)
 
