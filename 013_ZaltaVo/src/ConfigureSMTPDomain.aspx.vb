@@ -16,12 +16,11 @@ Partial Public Class ConfigureSMTPDomain
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Try
             If UtilConstants.WEB_SESSION Then
-                Dim sessionUser As User = CType(Session("User"), User)
-                UtilCommon.aSessionUser = sessionUser
-                If sessionUser Is Nothing Then
+                UtilCommon.aSessionUser = CType(Session("User"), User)
+                If UtilCommon.aSessionUser Is Nothing Then
                     Response.Redirect("Out.aspx")
                 End If
-                If Not sessionUser.UserRole.Equals("Admin") Then
+                If Not UtilCommon.aSessionUser.UserRole.Equals("Admin") Then
                     Response.Redirect("Out.aspx")
                 End If
             End If
