@@ -133,9 +133,7 @@ Partial Public Class FMOutFailLog
                                     Dim aMail As MailMessage = New MailMessage
                                     Dim aSMTP As SmtpClient = New SmtpClient
                                     Try
-                                        If System.IO.File.Exists(CStr(aUploadLogRow("filepath"))) = True Then
-                                            aMail.Attachments.Add(New Attachment(CStr(aUploadLogRow("filepath"))))
-                                        End If
+                                        aMail.Attachments.Add(New Attachment(CStr(aUploadLogRow("filepath"))))
                                         aMail.From = New MailAddress(aFrom)
                                         ' The gateway address is the fax number as the local part and
                                         ' the configured SMTP domain, e.g. "faxno@domain".

@@ -130,7 +130,7 @@ Partial Public Class FMOutOkLog
                         If FixNull(aRow("filepath")) <> "" AndAlso System.IO.File.Exists(CType(aRow("filepath"), String)) Then
                             Using aMail As New MailMessage(), aSmtp As New SmtpClient()
                                 'Attachments
-                                If System.IO.File.Exists(CType(aRow("filepath"), String)) Then aMail.Attachments.Add(New Attachment(CType(aRow("filepath"), String)))
+                                aMail.Attachments.Add(New Attachment(CType(aRow("filepath"), String)))
                                 'Send to
                                 aMail.From = New MailAddress(aEmailFrom)
                                 aMail.To.Add(New MailAddress(aNo("faxno") & "@" & aDomain))
