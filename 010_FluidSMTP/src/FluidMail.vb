@@ -74,10 +74,8 @@ Public Class FluidMail
     'Declare Engine objects
     Private aLogMgr As LogMgr = New LogMgr()
     Private aPOPMgr As POPMgr = New POPMgr()
-    Private aPOPMessage As POPMessage
     Private fileCtr As Integer = 0
     Private isAuth As Boolean = False
-    Private HasAuth As Boolean = False
     Private HasPOP3Auth As Boolean = False
     Private aSysConfigMgr As SysConfigMgr = New SysConfigMgr()
     Private aSysConfig As SysConfig
@@ -226,10 +224,8 @@ Public Class FluidMail
 
         If aUser Is Nothing = False Then
             e.Validated = True
-            HasAuth = True
         Else
             e.Validated = False
-            HasAuth = False
         End If
 
 
@@ -250,7 +246,6 @@ Public Class FluidMail
 
             'Need to dump this into the mail drop
             aLogMgr.DumpDB(message, aSysConfig)
-            HasAuth = False
         Catch exp As Exception
             aLogMgr.aLogger.Info("smtp_NewMailEvent:Exception:" & exp.Message.ToString(), FluidMailConstants.ERR, FluidMailConstants.LOGNAME)
             Throw
