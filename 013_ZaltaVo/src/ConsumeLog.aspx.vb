@@ -4,6 +4,7 @@ Partial Public Class ConsumeLog
     Inherits System.Web.UI.Page
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        LoginMgr.CheckAdminCurUser(Session, Response, IsCallback)
         Dim service As New Service1
         Dim ds As DataSet = service.getFluidLogDataSet()
         Dim table As DataTable = ds.Tables(0)

@@ -7,6 +7,7 @@ Public Class ShowDocUpload
     Protected WithEvents form1 As Global.System.Web.UI.HtmlControls.HtmlForm
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        LoginMgr.CheckCurUser(Session, Response, IsCallback)
         Dim filename As String = Request("filename")
         Dim uploadPath As String = FlShared.UtilElleVia.GetFileUploadPath
         Dim filePath As String = uploadPath & filename

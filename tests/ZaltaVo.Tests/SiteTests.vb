@@ -3,8 +3,8 @@ Imports Xunit
 
 ' The site's own classes as its pages call them: login and the page checks (LoginMgr), the menu
 ' trimmed by the licence, the licence page's key check, the fax queue (FaxmanMgr), the service
-' state text (Localizer), the log's document link, the desktop client's send-fax page, the line
-' monitor. One class, since the page tests set HttpContext.Current.
+' state text (Localizer), the log's document link, the desktop client's send-fax page and its
+' upload link, the line monitor. One class, since the page tests set HttpContext.Current.
 Public Class SiteTests
 
     Public Sub New()
@@ -164,6 +164,28 @@ Public Class SiteTests
         Assert.Equal("Ann", New TestSendFax().Open("ann@example.org", "1~ann@example.org~a.tif")("username"))
         Assert.Null(New TestSendFax().Open("ann@example.org", "2~ann@example.org~none.tif"))
         Assert.Null(New TestSendFax().Open("ann@example.org", "1~bob@example.org~b.tif"))
+    End Sub
+
+    Private Class TestShowDocUpload
+        Inherits ShowDocUpload
+        Protected Overrides ReadOnly Property SupportAutoEvents As Boolean = False
+    End Class
+
+    ' The send page's link to the client's upload opens it in a logged-in session only.
+    <Fact>
+    Public Sub UploadLinkOpensTheFileOnlyForALoggedInUser()
+        Dim aUpload As String = FlShared.UtilElleVia.GetFileUploadPath()
+        IO.Directory.CreateDirectory(aUpload)
+        IO.File.WriteAllText(aUpload & "1~ann@example.org~a.tif", "page")
+        Dim aContext As HttpContext = NewContext("filename=1~ann@example.org~a.tif")
+        Call New TestShowDocUpload().ProcessRequest(aContext)
+        Assert.Equal("/SessionOut.aspx", aContext.Response.RedirectLocation)
+
+        aContext = NewContext("filename=1~ann@example.org~a.tif")
+        LoginMgr.Login(aContext.Session, "admin", "admin")
+        Call New TestShowDocUpload().ProcessRequest(aContext)
+        Assert.Null(aContext.Response.RedirectLocation)
+        Assert.Equal("file", aContext.Response.ContentType)
     End Sub
 
     ' The monitor page listens to the fax engine; a fax the engine sends shows on its line.
