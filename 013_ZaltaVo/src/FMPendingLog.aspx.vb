@@ -14,6 +14,7 @@ Partial Public Class FMPendingLog
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Try
             LoginMgr.CheckCurUser(Session, Response, IsCallback)
+            aUserRow = CType(Session("User"), DataRow)
 
             ' Add cancel prompt
             Localizer.AddCancelFaxPrompt(Embed)

@@ -23,6 +23,7 @@ Public Class FMSendingLog
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Try
             LoginMgr.CheckCurUser(Session, Response, IsCallback)
+            aUserRow = CType(Session("User"), DataRow)
             Localizer.AddCancelFaxPrompt(Embed)
 
             'Initialize only the first time the page is displayed
