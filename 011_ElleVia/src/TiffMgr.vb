@@ -227,8 +227,9 @@ Public Class TiffMgr
 
 
     ''' <summary>
-    ''' Packs one bit per pixel, first pixel in the highest bit. It sums the bytes at offsets 2, 2
-    ''' and 3 of each 4-byte pixel. A bit is set when the sum is over 600, e.g. 250+250+255=755.
+    ''' Packs one bit per pixel, first pixel in the highest bit. It sums the blue, green and red
+    ''' bytes (offsets 0 to 2) of each 4-byte pixel. A bit is set when the sum is over 600, e.g.
+    ''' 250+250+255=755.
     ''' </summary>
     Private Shared Function GetBWPage(ByVal srcBitmap As Bitmap, _
                                     ByVal srcBitmapData As BitmapData, _
@@ -257,9 +258,9 @@ Public Class TiffMgr
             aRGB = 128
 
             For aColIdx = 0 To srcBitmap.Width - 1
-                aPxScan = srcBuffer(aSrcIdx + 2)
+                aPxScan = srcBuffer(aSrcIdx)
+                aPxScan = aPxScan + srcBuffer(aSrcIdx + 1)
                 aPxScan = aPxScan + srcBuffer(aSrcIdx + 2)
-                aPxScan = aPxScan + srcBuffer(aSrcIdx + 3)
 
                 If aPxScan > threshold Then
                     ' The mask bits are distinct, so the sum never exceeds 255.
