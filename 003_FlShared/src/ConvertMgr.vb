@@ -21,16 +21,16 @@ Public Class ConvertMgr
         Dim lReturnStr As String = ""
 
         Try
-            'delete existing destination file before processing
-            If System.IO.File.Exists(inDestFileName) Then
-                System.IO.File.Delete(inDestFileName)
-            End If
-
-
             'test source file should be tif
             If System.IO.File.Exists(inSrcFileName) Then
 
                 Dim sourceImage As New Bitmap(inSrcFileName.Replace("\"c, "/"c))
+
+                'delete existing destination file once its source is read
+                If System.IO.File.Exists(inDestFileName) Then
+                    System.IO.File.Delete(inDestFileName)
+                End If
+
                 Dim sizeData As New iTextSharp.text.Rectangle(sourceImage.Width, sourceImage.Height)
                 Dim doc As New Document(sizeData)
 

@@ -54,7 +54,8 @@ Public Class FaxLogDBTests
         Assert.Equal({"FAILURE", "SUCCESS"}, aDB.GetDTSort("fl_outfax", "oid").Rows.Cast(Of DataRow).Select(Function(r) CStr(r("status"))))
     End Sub
 
-    ' A logged TIFF gets a PDF beside it; a fax logged as PDF is made again from its TIFF.
+    ' A logged TIFF gets a PDF beside it; a fax logged as PDF is made again from its TIFF, and
+    ' keeps its PDF when the TIFF is gone or unreadable.
     <Fact>
     Public Sub ConvertsListedFaxesToPdfBesideTheirTiff()
         Dim aTif As String = aApp & "working/send/0000000001.tif"
@@ -63,13 +64,20 @@ Public Class FaxLogDBTests
             aPage.Save(aTif, Drawing.Imaging.ImageFormat.Tiff)
             aPage.Save(aTif.Replace("01.tif", "02.tif"), Drawing.Imaging.ImageFormat.Tiff)
         End Using
+        File.WriteAllText(aTif.Replace("01.tif", "03.pdf"), "%PDF")
+        File.WriteAllText(aTif.Replace("01.tif", "04.pdf"), "%PDF")
+        File.WriteAllText(aTif.Replace("01.tif", "04.tif"), "no image")
         Dim aFirst As String = AddFax("fl_outfax", #12/1/2024#, "SUCCESS", "", aTif)
         Dim aSecond As String = AddFax("fl_outfax", #12/1/2024#, "FAILURE", "", aTif.Replace("01.tif", "02.pdf"))
+        Dim aGone As String = AddFax("fl_outfax", #12/1/2024#, "SUCCESS", "", aTif.Replace("01.tif", "03.pdf"))
+        Dim aBroken As String = AddFax("fl_outfax", #12/1/2024#, "SUCCESS", "", aTif.Replace("01.tif", "04.pdf"))
 
-        aDB.ConvPDF(aFirst & "," & aSecond, "send")
+        aDB.ConvPDF(aFirst & "," & aSecond & "," & aGone & "," & aBroken, "send")
 
         Assert.True(File.Exists(Path.ChangeExtension(aTif, "pdf")))
         Assert.True(File.Exists(aTif.Replace("01.tif", "02.pdf")))
+        Assert.Equal("%PDF", File.ReadAllText(aTif.Replace("01.tif", "03.pdf")))
+        Assert.Equal("%PDF", File.ReadAllText(aTif.Replace("01.tif", "04.pdf")))
     End Sub
 
 End Class
