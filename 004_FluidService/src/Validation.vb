@@ -307,9 +307,13 @@ Public Class Validation
     Public Sub SendFailureEmail(ByVal aMessage As Message)
         Try
             UtilServiceMessage.DebugLog("Validation:SendFailureEmail:Sender:" & aMessage.Sender & "|Recipient:" & aMessage.Recipient & "|Subject:" & aMessage.Subject)
-            ' Uses the unprocessed Recipient and Subject, and always sends over SMTP through
-            ' the failure server option.
+            ' Uses the unprocessed Recipient and Subject, and goes through the failure server
+            ' option, where 0 means the user's local POP store as in SendTransEmail.
             aMailMessage = New Net.Mail.MailMessage(aMessage.Sender, aMessage.Recipient, aMessage.Subject, aMessage.BodyMessage)
+            If aMessage.TransmissionOption("SendFailToServerMSvrOid") = 0 Then
+                If Not aPOPMgr.AddMessage(aMessage.User.UserID, aMailMessage) Then UtilServiceMessage.DebugLog("Validation:SendFailureEmail:POP Add Failure.")
+                Exit Sub
+            End If
             aMailServerInfo = aMailServerInfoMgr.GetServerInfo(aMessage.TransmissionOption("SendFailToServerMSvrOid"))
             emailClient.Host = aMailServerInfo.Server
             emailClient.Port = aMailServerInfo.Port

@@ -154,6 +154,15 @@ Public Class FluidServiceTests
         Assert.Equal("0", Value(aCfg, "SELECT used_credit FROM fl_user WHERE userid = 'joe'"))
     End Sub
 
+    ' The failure server option 0 is the user's local POP store, as for every other notice.
+    <Fact>
+    Public Sub FailureNoticeWithTheLocalServerOptionGoesToThePopStore()
+        Dim aMessage As New Message With {.Sender = "joe@example.com", .Recipient = "joe@example.com", .Subject = "Failed", .BodyMessage = "No modem answers",
+            .User = New UserMgr().GetUserByEmail("joe@example.com"), .TransmissionOption = aCfg.GetDT("SELECT * FROM fl_transmission_option WHERE oid = " & aOption).Rows(0)}
+        FluidMgr.aValidation.SendFailureEmail(aMessage)
+        Assert.Contains("No modem answers", Value(aLog, "SELECT mimemessage FROM fl_pop_msg WHERE userid = 'joe'"))
+    End Sub
+
     <Fact>
     Public Sub IncomingSmsIsLoggedRoutedByTheFirstMatchingFilterAndForwarded()
         Dim aJoe As Integer = CInt(Value(aCfg, "SELECT oid FROM fl_user WHERE userid = 'joe'"))
